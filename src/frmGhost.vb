@@ -1,0 +1,25 @@
+Option Strict On
+Option Explicit On
+Imports System.Windows.Forms
+
+Public Class frmGhost
+    Private Sub GhostForm(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
+
+        BringToFront()
+        ' Replaces the designer's fixed 0.5 opacity with the user's setting.
+        Opacity = ei.Ghost_TaskBarOpacity
+
+        ' Tile if the flag is set or the file is "uPICTURE"; otherwise stretch.
+        If ei.Ghost_SteadOfImage = True OrElse ei.Ghost_ImageFile = "uPICTURE" Then
+            BackgroundImageLayout = ImageLayout.Tile
+            Application.DoEvents()
+        Else
+            BackgroundImageLayout = ImageLayout.Stretch
+            Application.DoEvents()
+        End If
+
+        BackgroundImage = New Bitmap(ei.Ghost_GhostImage)
+
+
+    End Sub
+End Class
