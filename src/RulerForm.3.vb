@@ -393,7 +393,7 @@ tag03:
     ' Minimize button.
     Private Sub MinimizeWindow()
         Me.WindowState = FormWindowState.Minimized
-        MyServices.Forms.ZoomForm.Hide()
+        My.Forms.BackdropForm.Hide()
     End Sub
 
     ' Configuration Box.
@@ -421,7 +421,7 @@ tag03:
                 End If
                 RulerToolTip.Active = SkinManager.IsVisible
 
-                MyServices.Forms.OverlayForm.Dispose()
+                My.Forms.OverlayForm.Dispose()
 
                 Opacity = SkinManager.CurrentSkin.OpacityLevel
                 SkinManager.DefaultBackColour = SkinManager.CurrentSkin.BackColour
@@ -637,12 +637,12 @@ tag03:
             Opacity = SkinManager.CurrentSkin.OpacityLevel
 
             If Opacity = 1 Then
-                MyServices.Forms.ZoomForm.Hide()
+                My.Forms.BackdropForm.Hide()
             Else
                 If SkinManager.DrawMode > 1 Then
-                    MyServices.Forms.ZoomForm.Show()
+                    My.Forms.BackdropForm.Show()
                 Else
-                    MyServices.Forms.ZoomForm.Hide()
+                    My.Forms.BackdropForm.Hide()
                 End If
             End If
 
@@ -655,11 +655,11 @@ tag03:
 
             If SkinManager.DrawMode > 1 AndAlso SkinManager.CurrentSkin.OpacityLevel <> ClickCount Then
                 If SkinManager.CurrentSkin.OpacityLevel = 1.0 Then
-                    MyServices.Forms.ZoomForm.Hide()
+                    My.Forms.BackdropForm.Hide()
                 Else
                     SkinManager.SelectedIndex = ZoomPicture.Location.X
                     SkinManager.HoverIndex = ZoomPicture.Location.Y
-                    MyServices.Forms.ZoomForm.Show()
+                    My.Forms.BackdropForm.Show()
                 End If
             End If
 

@@ -8,9 +8,7 @@ Partial Public NotInheritable Class RulerForm
     Private ScaleOnTop As Boolean = True
     Private _canvas As System.Drawing.Graphics
     Private _lastMousePoint As New Point
-    Dim PanelBoundsA, PanelBoundsB, PanelBoundsC, PanelBoundsD, PanelBoundsE, PanelBoundsF,
-        PanelBoundsG, PanelBoundsH, PanelBoundsI, PanelBoundsJ, PanelBoundsK, PanelBoundsL,
-        PanelBoundsM, PanelBoundsN As Rectangle
+    Dim PanelBoundsA As Rectangle
     Dim IsDragging As Boolean = False
     Dim IsResizing As Boolean = False
     Dim IsMoving As Boolean = False

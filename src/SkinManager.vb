@@ -629,13 +629,13 @@ Partial Module SkinManager
             If SettingsHolder.Settings.Language <> Globalization.CultureInfo.CurrentUICulture.ToString Then
                 System.Threading.Thread.CurrentThread.CurrentUICulture = New System.Globalization.CultureInfo(SettingsHolder.Settings.Language)
             End If
-
-            '##########################################
-            ' Carregar o arquivo de recursos para uso
-            '##########################################
-            Resources = New System.Resources.ResourceManager(StringDecoder.LookupString(-1266719487), System.Reflection.Assembly.GetExecutingAssembly())
         Catch
         End Try
+
+        '##########################################
+        ' Carregar o arquivo de recursos para uso
+        '##########################################
+        Resources = New System.Resources.ResourceManager(StringDecoder.LookupString(-1266719487), System.Reflection.Assembly.GetExecutingAssembly())
 
         ' Both loads read from Resources, so they must run after it is created above.
         LoadLocalizedStrings()
@@ -1038,6 +1038,53 @@ Partial Module SkinManager
     End Sub
 
     ''' <summary>
+    ''' Carrega a skin skinName do diretório de skins para a skin atual, o inverso de SaveSkin.
+    ''' Retorna False quando o arquivo não pode ser lido.
+    ''' </summary>
+    Friend Function LoadSkin(ByVal skinName As String) As Boolean
+        skinName = GetInternalSkinName(skinName)
+
+        Dim path As String
+        path = SkinDirectory & StringDecoder.LookupString(-1266727466) & skinName & StringDecoder.LookupString(-1266727529)
+
+        Try
+            Dim mSettings2 As galvorix.Ruler = SkinStore(Of galvorix.Ruler).Load(path)
+            With CurrentSkin
+                .SkinName = mSettings2.Name
+                .SkinEnabled = mSettings2.SkinEnabled
+                .LineBoxesColour = mSettings2.LineBoxes
+                .LineTicksAndSidesColour = mSettings2.LineTicksAndSides
+                .NumbersColour = mSettings2.Numbers
+                .LineLengthColour = mSettings2.LineLength
+                .LineMeasuringColour = mSettings2.LineMeasuring
+                .LineMidpointColour = mSettings2.LineMidpoint
+                .LineThirdsColour = mSettings2.LineThirds
+                .LineGoldenRatioColour = mSettings2.LineGoldenRatio
+                .TransparencyColour = mSettings2.TransparencyColour
+                .Tiled = mSettings2.Tiled
+                .HorizontalRotation = mSettings2.HorizontalRotation
+                .VerticalRotation = mSettings2.VerticalRotation
+                .HorizontalBackground = mSettings2.HorizontalBackground
+                .VerticalBackground = mSettings2.VerticalBackground
+                .BackgroundImageFileName = mSettings2.BackgroundImageFileName
+                .Opacity = mSettings2.Opacity
+            End With
+            Return True
+        Catch
+            Return False
+        End Try
+
+    End Function
+
+    ''' <summary>
+    ''' Apaga o arquivo da skin skinName do diretório de skins
+    ''' </summary>
+    Friend Sub RemoveSkin(ByVal skinName As String)
+        skinName = GetInternalSkinName(skinName)
+        IO.File.Delete(SkinDirectory & StringDecoder.LookupString(-1266727466) & skinName & StringDecoder.LookupString(-1266727529))
+    End Sub
+
+    ''' <summary>
     ''' Remove o atributo de somente leitura de um arquivo
     ''' </summary>
     ''' <param name="filePath"></param>
@@ -1329,6 +1376,105 @@ Partial Module SkinManager
         Friend HorizontalBackground As Image
         Friend VerticalBackground As Image
         Friend BackgroundImageFileName As String
+        ''' <summary>
+        ''' The colour picker's magnified view and the colour picked from it.
+        ''' </summary>
+        Friend MagnifierImage As Image
+        Friend PickedColour As Color
+
+        ' The names the callers use for the fields above.
+        Friend Property Name As String
+            Get
+                Return SkinName
+            End Get
+            Set(value As String)
+                SkinName = value
+            End Set
+        End Property
+
+        Friend ReadOnly Property TileBackground As Boolean
+            Get
+                Return Tiled
+            End Get
+        End Property
+
+        Friend ReadOnly Property OpacityLevel As Single
+            Get
+                Return Opacity
+            End Get
+        End Property
+
+        Friend ReadOnly Property KeyColour As Color
+            Get
+                Return TransparencyColour
+            End Get
+        End Property
+
+        Friend ReadOnly Property BackColour As Color
+            Get
+                Return TransparencyColour
+            End Get
+        End Property
+
+        Friend ReadOnly Property HorizontalImage As Image
+            Get
+                Return HorizontalBackground
+            End Get
+        End Property
+
+        Friend ReadOnly Property BottomImage As Image
+            Get
+                Return HorizontalBackground
+            End Get
+        End Property
+
+        Friend ReadOnly Property VerticalImage As Image
+            Get
+                Return VerticalBackground
+            End Get
+        End Property
+
+        Friend ReadOnly Property RightImage As Image
+            Get
+                Return VerticalBackground
+            End Get
+        End Property
+
+        Friend ReadOnly Property BorderColor As Color
+            Get
+                Return LineTicksAndSidesColour
+            End Get
+        End Property
+
+        Friend ReadOnly Property TextColor As Color
+            Get
+                Return LineLengthColour
+            End Get
+        End Property
+
+        Friend ReadOnly Property MarkerColor As Color
+            Get
+                Return LineMeasuringColour
+            End Get
+        End Property
+
+        Friend ReadOnly Property CanvasColor As Color
+            Get
+                Return LineMidpointColour
+            End Get
+        End Property
+
+        Friend ReadOnly Property GoldenColor As Color
+            Get
+                Return LineGoldenRatioColour
+            End Get
+        End Property
+
+        Friend ReadOnly Property ThirdsColor As Color
+            Get
+                Return LineThirdsColour
+            End Get
+        End Property
     End Structure
 
 End Module

@@ -2,7 +2,7 @@ Option Strict On
 Option Explicit On
 Imports System.Windows.Forms
 
-Public Class frmGhost
+Public Class BackdropForm
     Private Sub GhostForm(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
 
         BringToFront()

@@ -1,0 +1,2 @@
+Friend NotInheritable Class ActionHelper
+End Class
