@@ -419,10 +419,10 @@ Partial Public NotInheritable Class RulerForm
             Dim fileWatcher As New FileSystemWatcher With {
                 .Path = SkinWatchFolder,
                 .IncludeSubdirectories = False,
-                .Filter = StringDecoder.LookupString(-1266727512)
+                .Filter = StringDecoder.LookupString(-1266727512),
+                .SynchronizingObject = Me
             }
-            ' No SynchronizingObject is set, so this runs on a thread-pool thread, not the UI
-            ' thread.
+            ' SynchronizingObject runs this on the UI thread, which owns the window it hides.
             AddHandler fileWatcher.Created, Sub(sender As Object, e As System.IO.FileSystemEventArgs)
                                                 Me.SkinFileCreated = True
                                                 SaveAndExit()
