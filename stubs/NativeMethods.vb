@@ -139,7 +139,7 @@ Friend NotInheritable Class NativeMethods
     ''' </summary>
     Friend Shared Function BitBlt(ByVal hdcDest As IntPtr, ByVal nXDest As Integer, ByVal nYDest As Integer, ByVal nWidth As Integer, ByVal nHeight As Integer, ByVal hdcSrc As IntPtr, ByVal nXSrc As Integer, ByVal nYSrc As Integer, ByVal dwRop As Integer) As Boolean
         Dim origin As Point = WindowBounds(Context(hdcSrc).Window).Location
-        Dim target As Bitmap
+        Dim target As Bitmap = Nothing
         SyncLock Bitmaps
             If Not Bitmaps.TryGetValue(Context(hdcDest).Selected, target) Then Return False
         End SyncLock
