@@ -189,4 +189,13 @@ Partial Public NotInheritable Class OverlayForm
 
 
 
+    Private Sub RepaintOverlay()
+        g = BottomPanel.CreateGraphics()
+        DrawButtons(g, BottomPanel.Width, BottomPanel.Height, True)
+        g.Dispose()
+        g = RightPanel.CreateGraphics()
+        DrawButtons(g, RightPanel.Width, RightPanel.Height, False)
+        g.Dispose()
+    End Sub
+
 End Class

@@ -5,6 +5,15 @@ Partial Public NotInheritable Class RulerForm
     Friend ZoomPanel As Panel
     Friend ScrollAnchor As Label
 
+    'Form overrides dispose to clean up the component list.
+    <System.Diagnostics.DebuggerNonUserCode()>
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        If disposing AndAlso _components IsNot Nothing Then
+            _components.Dispose()
+        End If
+        MyBase.Dispose(disposing)
+    End Sub
+
     <System.Diagnostics.DebuggerStepThrough()>
     Private Sub InitializeComponent()
         Me._components = New System.ComponentModel.Container()
