@@ -1,0 +1,217 @@
+''' <summary>
+''' The ruler's own jobs, driven through its key, mouse and paint events as the program wires them.
+''' </summary>
+Public Class RulerTests
+    Implements IDisposable
+
+    Private ReadOnly Ruler As RulerForm = Ui.StartRuler()
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Ui.Close(Ruler)
+    End Sub
+
+    Private ReadOnly Property Location As Point
+        Get
+            Return Ui.Run(Function() Ruler.RulerPanel.Location)
+        End Get
+    End Property
+
+    Private Function Value(ByVal name As String) As Object
+        Return Ui.Run(Function() Ui.Field(Ruler, name))
+    End Function
+
+    ''' <summary>
+    ''' The colour on screen at a point of the ruler panel, once its paint has run.
+    ''' </summary>
+    Private Function PixelAt(ByVal x As Integer, ByVal y As Integer) As Color
+        Return Ui.Run(Function()
+                          Ruler.RulerPanel.Refresh()
+                          Application.DoEvents()
+                          Dim onScreen As Point = Ruler.RulerPanel.PointToScreen(New Point(x, y))
+                          Using pixel As New Bitmap(1, 1)
+                              Using g As Graphics = Graphics.FromImage(pixel)
+                                  g.CopyFromScreen(onScreen, Point.Empty, New Size(1, 1))
+                              End Using
+                              Return pixel.GetPixel(0, 0)
+                          End Using
+                      End Function)
+    End Function
+
+    <Fact>
+    Public Sub ArrowKeysMoveTheRulerAndShiftMovesItByTheBumpStep()
+        Dim start As Point = Location
+        Ui.Press(Ruler, Keys.Right)
+        Ui.Press(Ruler, Keys.Down)
+        Ui.Press(Ruler, Keys.Left Or Keys.Shift)
+        Assert.Equal(New Point(start.X + 1 - SkinManager.HitTolerance, start.Y + 1), Location)
+    End Sub
+
+    <Fact>
+    Public Sub DraggingTheBodyMovesTheRuler()
+        Dim start As Point = Location
+        Ui.Mouse(Ruler, "OnMouseDown", MouseButtons.Left, 300, 60)
+        Ui.Mouse(Ruler, "OnMouseMove", MouseButtons.Left, 340, 30)
+        Ui.Mouse(Ruler, "OnMouseUp", MouseButtons.Left, 340, 30)
+        Assert.Equal(New Point(start.X + 40, start.Y - 30), Location)
+    End Sub
+
+    <Fact>
+    Public Sub TheFenceKeepsTheRulerOnScreenOnlyWhenOn()
+        Ui.Run(Sub() Ruler.RulerPanel.Location = New Point(0, 0))
+        SkinManager.IsEnabled = True
+        Ui.Press(Ruler, Keys.Left)
+        Assert.Equal(New Point(0, 0), Location)
+        SkinManager.IsEnabled = False
+        Ui.Press(Ruler, Keys.Left)
+        Assert.Equal(New Point(-1, 0), Location)
+    End Sub
+
+    <Fact>
+    Public Sub DraggingTheEndHandleSetsTheLengthNotBelow100()
+        Dim width As Integer = Ui.Run(Function() Ruler.RulerPanel.Width)
+        Ui.Mouse(Ruler, "OnMouseDown", MouseButtons.Left, width - 5, 85)
+        Ui.Mouse(Ruler, "OnMouseMove", MouseButtons.Left, 499, 85)
+        Assert.Equal(500, Ui.Run(Function() Ruler.RulerPanel.Width))
+        Ui.Mouse(Ruler, "OnMouseMove", MouseButtons.Left, 20, 85)
+        Ui.Mouse(Ruler, "OnMouseUp", MouseButtons.Left, 20, 85)
+        Assert.Equal(100, Ui.Run(Function() Ruler.RulerPanel.Width))
+    End Sub
+
+    <Fact>
+    Public Sub MiddleClickOnTheEndStretchesToTheNextColourEdge()
+        ' Right of the ruler the screen is one colour up to its edge.
+        Dim width As Integer = Ui.Run(Function() Ruler.RulerPanel.Width)
+        Ui.Mouse(Ruler, "OnMouseDown", MouseButtons.Middle, width - 5, 85)
+        Assert.Equal(Screen.PrimaryScreen.Bounds.Width, Ui.Run(Function() Ruler.RulerPanel.Right))
+    End Sub
+
+    <Fact>
+    Public Sub AClickOnTheScaleSetsTheMarkerFromEitherZero()
+        Dim width As Integer = Ui.Run(Function() Ruler.RulerPanel.Width)
+        Ui.Mouse(Ruler, "OnMouseDown", MouseButtons.Left, 99, 10)
+        Assert.Equal(100, Value("HoveredGuide"))
+        Assert.Equal(width - 100, Value("LeftGuideIndex"))
+        Assert.Equal(SkinManager.CurrentSkin.MarkerColor.ToArgb(), PixelAt(99, 50).ToArgb())
+
+        Ui.Run(Sub() Ui.SetField(Ruler, "LeftToRightHor", False))
+        Ui.Mouse(Ruler, "OnMouseDown", MouseButtons.Left, 99, 10)
+        Assert.Equal(width - 99, Value("LeftGuideIndex"))
+    End Sub
+
+    <Fact>
+    Public Sub TheScaleHasItsTicksAndTheLengthLabel()
+        ' The tick of 100 is 20 long, the one of 105 is 5 long; 102 has none.
+        Dim tick As Integer = SkinManager.CurrentSkin.BorderColor.ToArgb()
+        Assert.Equal(tick, PixelAt(99, 18).ToArgb())
+        Assert.Equal(tick, PixelAt(104, 3).ToArgb())
+        Assert.NotEqual(tick, PixelAt(104, 8).ToArgb())
+        Assert.NotEqual(tick, PixelAt(101, 3).ToArgb())
+        Dim width As Integer = Ui.Run(Function() Ruler.RulerPanel.Width)
+        Dim label As Integer = SkinManager.CurrentSkin.TextColor.ToArgb()
+        Assert.Contains(Enumerable.Range(width - 30, 30).SelectMany(Function(x) Enumerable.Range(67, 12).Select(Function(y) New Point(x, y))),
+                        Function(p) PixelAt(p.X, p.Y).ToArgb() = label)
+    End Sub
+
+    <Fact>
+    Public Sub TheGuidesSitAtHalfThirdsAndTheGoldenRatio()
+        Ui.Run(Sub() Ui.SetField(Ruler, "RulerWidth", 500.0F))
+        Assert.Equal(18, Ui.Run(Function() Ui.Call_(Ruler, "HalfRoundedByDigit", 37)))
+        Assert.Equal(309, Ui.Run(Function() Ui.Call_(Ruler, "GoldenRatioSize")))
+        Dim thirds() As Object = {0, 0}
+        Ui.Run(Sub() Ui.Call_(Ruler, "SplitIntoThirds", thirds))
+        Assert.Equal({167, 333}, thirds.Cast(Of Integer)())
+    End Sub
+
+    <Fact>
+    Public Sub LabelsOfASegmentComeOutInOrderAlongTheScale()
+        Dim taken As New List(Of Integer)
+        Ui.Run(Sub()
+                   For Each name As String In {"ExtractLargest", "ExtractSmallest"}
+                       Ui.Call_(Ruler, "ClearLevels")
+                       Ui.Call_(Ruler, "AddLevel", 250, Color.Red)
+                       Ui.Call_(Ruler, "AddLevel", 120, Color.Blue)
+                       Ui.Call_(Ruler, "AddLevel", 300, Color.Green)
+                       For i As Integer = 1 To 3
+                           Dim band() As Object = {0, Color.Empty}
+                           Ui.Call_(Ruler, name, band)
+                           taken.Add(CInt(band(0)))
+                       Next
+                   Next
+               End Sub)
+        Assert.Equal({120, 250, 300, 300, 250, 120}, taken)
+    End Sub
+
+    <Fact>
+    Public Sub RotateFlipAndHomeReset()
+        Dim width As Single = CSng(Value("RulerWidth"))
+        Ui.Press(Ruler, Keys.Divide)
+        Assert.False(SkinManager.IsTracking)
+        Assert.Equal(New Size(100, CInt(width)), Ui.Run(Function() Ruler.RulerPanel.Size))
+        Ui.Press(Ruler, Keys.I)
+        Assert.False(CBool(Value("ScaleOnTop")))
+
+        Ui.Press(Ruler, Keys.Home)
+        Assert.True(SkinManager.IsTracking)
+        Assert.True(CBool(Value("ScaleOnTop")))
+        Assert.Equal(New Size(250, 100), Ui.Run(Function() Ruler.RulerPanel.Size))
+        Assert.Equal(SkinManager.MouseAnchor, Location)
+    End Sub
+
+    <Fact>
+    Public Sub TheReadingGuideTurnsOnGrowsShrinksAndHidesItsIcons()
+        Ui.Press(Ruler, Keys.I Or Keys.Shift)
+        Assert.True(SkinManager.IsLoaded)
+        ' Its first paint gives the guide its least thickness, 21 on a horizontal ruler.
+        Ui.Run(Sub() Ruler.RulerPanel.Refresh())
+        Assert.Equal(21, Value("ReadingGuideThickness"))
+        ' Presses under 100 ms apart take longer steps: these are a user's separate presses.
+        Threading.Thread.Sleep(150)
+        Ui.Press(Ruler, Keys.PageDown)
+        Assert.Equal(New Size(Ui.Run(Function() Ruler.RulerPanel.Width), 32), Ui.Run(Function() Ruler.RulerPanel.Size))
+        Threading.Thread.Sleep(150)
+        Ui.Press(Ruler, Keys.PageUp)
+        Assert.Equal(21, Value("ReadingGuideThickness"))
+
+        ' The mouse away from the icons starts the timer that hides them.
+        Ui.Mouse(Ruler, "OnMouseMove", MouseButtons.None, 300, 5)
+        Dim deadline As Date = Now.AddSeconds(10)
+        Do Until SkinManager.IsSaving OrElse Now > deadline
+            Threading.Thread.Sleep(100)
+        Loop
+        Assert.True(SkinManager.IsSaving)
+        Ui.Press(Ruler, Keys.I Or Keys.Shift)
+    End Sub
+
+    <Fact>
+    Public Sub TheGuideStopsAtZeroAndAtHalfTheScreen()
+        Ui.Run(Sub() Ui.SetField(Ruler, "ReadingGuideThickness", 0))
+        Assert.False(CBool(Ui.Run(Function() Ui.Call_(Ruler, "DecreaseReadingGuideThickness"))))
+        Dim half As Integer = Screen.PrimaryScreen.Bounds.Height \ 2
+        Ui.Run(Sub() Ui.SetField(Ruler, "ReadingGuideThickness", half - 1))
+        Assert.True(CBool(Ui.Run(Function() Ui.Call_(Ruler, "IncreaseReadingGuideThickness"))))
+        Assert.False(CBool(Ui.Run(Function() Ui.Call_(Ruler, "IncreaseReadingGuideThickness"))))
+        Assert.Equal(half, Value("ReadingGuideThickness"))
+    End Sub
+
+    <Fact>
+    Public Sub TheNextSkinIsLoadedOntoTheRuler()
+        ' The listing stands in for the skin folder's, whose pattern is hidden.
+        SkinManager.SkinNames = {"-1266725726", "-1266727576", "-1266727585", "-1266727677"}
+        SkinManager.ComputeAdjacentSkins()
+        Ui.Press(Ruler, Keys.O)
+        Assert.Equal("-1266727677", SkinManager.CurrentSkin.SkinName)
+        Assert.Equal(0.5, Ui.Run(Function() Ruler.Opacity), 2)
+        SkinManager.SkinNames = Nothing
+    End Sub
+
+    <Fact>
+    Public Sub HoveringAnIconShowsItsTipAndTheHelpIconTurnsTipsOff()
+        Ui.Mouse(Ruler, "OnMouseMove", MouseButtons.None, 5, 75)
+        Assert.StartsWith("-1266713815", Ui.Run(Function() Ruler.RulerToolTip.GetToolTip(Ruler.RulerPanel)))
+        Dim shown As Boolean = SkinManager.IsVisible
+        Ui.Mouse(Ruler, "OnMouseDown", MouseButtons.Left, 5, 95)
+        Assert.Equal(Not shown, SkinManager.IsVisible)
+        Assert.Equal(Not shown, Ui.Run(Function() Ruler.RulerToolTip.Active))
+    End Sub
+
+End Class
