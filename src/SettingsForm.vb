@@ -109,8 +109,10 @@ Partial Public NotInheritable Class SettingsForm
     End Sub
 
     Private Sub NumericOpacity_ValueChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles NumericOpacity.ValueChanged
+        ' The designer's minimum changes the value before the dialog is loaded: that is no edit.
+        If Not Me.IsHandleCreated Then Exit Sub
         SkinManager.CurrentSkin.Opacity = NumericOpacity.Value
-        If Me.IsHandleCreated Then Me.BeginInvoke(New MethodInvoker(AddressOf ShowPreview))
+        Me.BeginInvoke(New MethodInvoker(AddressOf ShowPreview))
     End Sub
 
     Private Sub CheckTiled_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles CheckTiled.CheckedChanged

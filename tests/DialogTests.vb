@@ -78,6 +78,7 @@ Public Class DialogTests
         SkinManager.CurrentSkin.LineMeasuringColour = Color.Empty
         Assert.True(SkinManager.LoadSkin(SkinManager.CurrentSkin.SkinName))
         Assert.Equal(Color.FromArgb(255, 255, 128, 0).ToArgb(), SkinManager.CurrentSkin.MarkerColor.ToArgb())
+        Assert.Equal(1.0F, SkinManager.CurrentSkin.OpacityLevel)
         galvorix.My.Settings.scale = 1
     End Sub
 
