@@ -104,10 +104,11 @@ Partial Public NotInheritable Class RulerForm
         RulerToolTip.Active = SkinManager.IsVisible
     End Sub
 
+    ''' <summary>
+    ''' The help balloons follow the saved setting, as after the settings dialog.
+    ''' </summary>
     Private Sub FinishStartup()
         RulerToolTip.Active = SkinManager.IsVisible
-        UpdateHandleRects()
-        RefreshDisplay()
     End Sub
 
     Private Sub MigrateSettings()
