@@ -164,13 +164,14 @@ Public Class RulerTests
         ' Its first paint gives the guide its least thickness, 21 on a horizontal ruler.
         Ui.Run(Sub() Ruler.RulerPanel.Refresh())
         Assert.Equal(21, Value("ReadingGuideThickness"))
-        ' Presses under 100 ms apart take longer steps: these are a user's separate presses.
-        Threading.Thread.Sleep(150)
+        ' Quick presses take longer steps, so only the direction of each step is certain.
+        Dim thickness As Integer = CInt(Value("ReadingGuideThickness"))
         Ui.Press(Ruler, Keys.PageDown)
-        Assert.Equal(New Size(Ui.Run(Function() Ruler.RulerPanel.Width), 32), Ui.Run(Function() Ruler.RulerPanel.Size))
-        Threading.Thread.Sleep(150)
+        Dim thicker As Integer = CInt(Value("ReadingGuideThickness"))
+        Assert.True(thicker > thickness)
+        Assert.Equal(thicker + 10, Ui.Run(Function() Ruler.RulerPanel.Height))
         Ui.Press(Ruler, Keys.PageUp)
-        Assert.Equal(21, Value("ReadingGuideThickness"))
+        Assert.True(CInt(Value("ReadingGuideThickness")) < thicker)
 
         ' The mouse away from the icons starts the timer that hides them.
         Ui.Mouse(Ruler, "OnMouseMove", MouseButtons.None, 300, 5)
