@@ -43,15 +43,30 @@ Friend Module Ui
                    End Function)
     End Function
 
+    ''' <summary>
+    ''' A key on the ruler. The window system's answers to the last change are taken in first, as
+    ''' between a user's presses, so a late one does not undo this key's change.
+    ''' </summary>
     Friend Sub Press(ByVal ruler As RulerForm, ByVal key As Keys)
+        Settle()
         Run(Sub() Call_(ruler, "OnKeyDown", New KeyEventArgs(key)))
+        Settle()
+    End Sub
+
+    Private Sub Settle()
+        Run(Sub()
+                Threading.Thread.Sleep(50)
+                Application.DoEvents()
+            End Sub)
     End Sub
 
     ''' <summary>
     ''' A mouse event on the ruler panel, in its coordinates: "OnMouseDown", "OnMouseMove", ...
     ''' </summary>
     Friend Sub Mouse(ByVal ruler As RulerForm, ByVal what As String, ByVal button As MouseButtons, ByVal x As Integer, ByVal y As Integer)
+        Settle()
         Run(Sub() Call_(ruler.RulerPanel, what, New MouseEventArgs(button, 1, x, y, 0)))
+        Settle()
     End Sub
 
     Friend Function Field(ByVal target As Object, ByVal name As String) As Object
