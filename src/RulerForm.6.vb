@@ -282,8 +282,8 @@ Partial Public NotInheritable Class RulerForm
     End Function
 
     Private Sub OnFormShown(ByVal sender As Object, ByVal e As System.EventArgs)
-        ' The form is made topmost except in debug mode.
-        If Not SkinManager.IsDebugMode Then
+        ' The form is made topmost except in debug mode, unless the exit-at-once switch has closed it.
+        If Not SkinManager.IsDebugMode AndAlso Not IsDisposed Then
             Call SkinManager.SetTopMost(CInt(Me.Handle.ToInt64()), True)
         End If
     End Sub

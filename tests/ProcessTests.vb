@@ -48,6 +48,13 @@ Public Class ProcessTests
     End Sub
 
     <Fact>
+    Public Sub TheExitSwitchEndsTheProgramWithoutAnError()
+        Launch("-1266727354")
+        Assert.True(Program.WaitForExit(20000))
+        Assert.Equal(0, Program.ExitCode)
+    End Sub
+
+    <Fact>
     Public Sub ConfirmingTheExitQuestionSavesWhereTheRulerWas()
         Launch("")
         Type("key Right")
