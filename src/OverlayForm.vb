@@ -47,7 +47,9 @@ Partial Public NotInheritable Class OverlayForm
                 RightPanel.BackgroundImageLayout = System.Windows.Forms.ImageLayout.Stretch
             End If
 
-            ' Each panel gets its own bitmap copy of the skin image.
+            ' Each panel gets its own bitmap copy of the skin image, in place of the last one.
+            If BottomPanel.BackgroundImage IsNot Nothing Then BottomPanel.BackgroundImage.Dispose()
+            If RightPanel.BackgroundImage IsNot Nothing Then RightPanel.BackgroundImage.Dispose()
             BottomPanel.BackgroundImage = New Bitmap(SkinManager.CurrentSkin.BottomImage)
             RightPanel.BackgroundImage = New Bitmap(SkinManager.CurrentSkin.RightImage)
             ' Lets pending window messages, such as the panels' repaints, run before the overlay

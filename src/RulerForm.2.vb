@@ -219,10 +219,10 @@ Partial Public NotInheritable Class RulerForm
                     ScaleOnTop = True
                     RulerWidth = 250
                     RulerHeight = 100
-                    HoveredGuide -= 1
-                    LeftGuideIndex -= 1
-                    SelectedGuide -= 1
-                    RightGuideIndex -= 1
+                    HoveredGuide = -1
+                    LeftGuideIndex = -1
+                    SelectedGuide = -1
+                    RightGuideIndex = -1
                     IsLoading = False
 
                     LeftToRightHor = True
@@ -413,8 +413,8 @@ Partial Public NotInheritable Class RulerForm
         Static AutoExpireInterval As Double = 1
         Dim limit As Integer
 
-        ' The limit is half the height of the screen that contains the ruler. If the ruler is on
-        ' no screen, the limit is 0 and the thickness cannot grow.
+        ' The limit is half the height (the width on a vertical ruler) of the screen that contains
+        ' the ruler. If the ruler is on no screen, the limit is 0 and the thickness cannot grow.
         limit = CInt(GetBoundsHeightAt(RulerPanel.Location) / 2)
 
         'Is there space to bump into?
@@ -512,7 +512,7 @@ Partial Public NotInheritable Class RulerForm
             If bounds.Contains(point) Then
                 bounds = SkinManager.Screens(index).Bounds
                 ' Returns the first monitor whose bounds contain the point, and 0 if none does.
-                Return bounds.Height
+                Return If(SkinManager.IsTracking, bounds.Height, bounds.Width)
             End If
         Next
 

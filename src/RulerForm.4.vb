@@ -38,9 +38,10 @@ Partial Public NotInheritable Class RulerForm
                     Threading.Thread.Sleep(500)
                     Application.DoEvents()
                     If Me.ZoomLevel > 1 Then
-                        ' ResetZoom forces DrawMode back to 1, so the newly chosen mode is saved
-                        ' around the call.
+                        ' ResetZoom unscales by DrawMode and forces it back to 1, so it runs with
+                        ' the old factor and the newly chosen mode is saved around the call.
                         Dim savedMode As Integer = SkinManager.DrawMode
+                        SkinManager.DrawMode = Me.ZoomLevel
                         Me.ResetZoom()
                         SkinManager.DrawMode = savedMode
                     End If
@@ -56,7 +57,9 @@ Partial Public NotInheritable Class RulerForm
                     Dim capture As New ScreenCapture
                     ' The capture is scaled to the screen size times the mode. For example,
                     ' 1920x1080 at mode 2 gives a 3840x2160 bitmap.
-                    SkinManager.CurrentImage = New Bitmap(capture.CaptureDesktop().GetThumbnailImage(Screen.PrimaryScreen.Bounds.Width * SkinManager.DrawMode, Screen.PrimaryScreen.Bounds.Height * SkinManager.DrawMode, Nothing, Nothing))
+                    Using desktop As Image = capture.CaptureDesktop(), thumbnail As Image = desktop.GetThumbnailImage(Screen.PrimaryScreen.Bounds.Width * SkinManager.DrawMode, Screen.PrimaryScreen.Bounds.Height * SkinManager.DrawMode, Nothing, Nothing)
+                        SkinManager.CurrentImage = New Bitmap(thumbnail)
+                    End Using
                     Me.RulerPanel.Visible = True
                     Me.Location = New Point(Screen.PrimaryScreen.Bounds.X, Screen.PrimaryScreen.Bounds.Y)
                     Me.TransparencyKey = SkinManager.DefaultBackColour
@@ -251,7 +254,7 @@ Partial Public NotInheritable Class RulerForm
                     ' The far edge stays fixed while the near edge moves. If the length would drop
                     ' below 100, the near edge is pinned 100 short of the far edge. For example, X
                     ' 50 and width 300 give 250.
-                    Dim minX As Integer = CInt(Me.RulerPanel.Location.X + Me.RulerWidth - 100)
+                    Dim minX As Integer = CInt(Me.RulerPanel.Location.X + (Me.RulerWidth - 100) * SkinManager.DrawMode)
 
                     ' The mouse delta arrives in zoomed pixels, so it is divided by DrawMode to
                     ' get ruler units.
@@ -274,7 +277,7 @@ Partial Public NotInheritable Class RulerForm
                         End If
                     End If
                 Else
-                    Dim minY As Integer = CInt(Me.RulerPanel.Location.Y + Me.RulerHeight - 100)
+                    Dim minY As Integer = CInt(Me.RulerPanel.Location.Y + (Me.RulerHeight - 100) * SkinManager.DrawMode)
 
                     Me.RulerHeight -= e.Y / SkinManager.DrawMode
                     If Me.RulerHeight < 100 Then
@@ -429,7 +432,7 @@ Partial Public NotInheritable Class RulerForm
             ' IsExiting also serves as a re-entry guard, because DoEvents below can dispatch
             ' events that call back into this method.
             If Me.IsExiting Then
-                Exit Try
+                Return
             End If
             If Me.IsDragging AndAlso SkinManager.DrawMode = 1 Then
                 Return

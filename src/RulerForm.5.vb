@@ -149,6 +149,7 @@ Partial Public NotInheritable Class RulerForm
     Private Sub DrawFrame(ByVal frameWidth As Integer, ByVal frameHeight As Integer)
         Try
             'СОЗДАЕМ РИСУНОК
+            If _canvas IsNot Nothing Then _canvas.Dispose()
             _canvas = GetDrawingSurface().CreateGraphics
             PanelBoundsA = New Rectangle(0, 0, frameWidth, frameHeight)
             If SkinManager.DrawMode > 1 Then
@@ -207,7 +208,7 @@ Partial Public NotInheritable Class RulerForm
                     ' on top.
                     PanelBoundsL = New Rectangle(PanelBoundsA.X, PanelBoundsA.Y, dragBand, PanelBoundsA.Height)
                 Else
-                    PanelBoundsL = New Rectangle(RulerWidth - dragBand, PanelBoundsA.Y, RulerWidth, PanelBoundsA.Height)
+                    PanelBoundsL = New Rectangle(RulerWidth - dragBand, PanelBoundsA.Y, dragBand, PanelBoundsA.Height)
                 End If
             End If
             ' Icons are drawn unless IsLoaded and IsSaving are both set.

@@ -97,7 +97,7 @@ Partial Public NotInheritable Class RulerForm
 
         If showThirds Then
             SplitIntoThirds(firstThird, secondThird)
-            If firstThird < 121 AndAlso (SkinManager.IsTracking OrElse (LeftToRightVer AndAlso SkinManager.IsNotTracking)) Then
+            If firstThird < 121 AndAlso ((LeftToRightHor AndAlso SkinManager.IsTracking) OrElse (LeftToRightVer AndAlso SkinManager.IsNotTracking)) Then
                 firstThirdLevel = 0
             Else
                 firstThirdLevel = firstThird \ 100

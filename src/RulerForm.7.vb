@@ -149,7 +149,7 @@ Partial Public NotInheritable Class RulerForm
                         ' inset from the segment edge, so the label clears the tick at the end.
                         If y = 0 OrElse RulerWidth <= 220 Then
                             str_font = SkinManager.TextFont
-                            cor_pos_y_start = 22 * SkinManager.DrawMode
+                            cor_pos_y_start = 22
                         End If
 
                         str = CStr(CInt(CDbl(CStr(x)) * SkinManager.ScaleFactor * 10) / 10)
@@ -507,10 +507,8 @@ Partial Public NotInheritable Class RulerForm
 
             Dim cmTCUsed As Boolean = False
             If Frame > 0 Then
-                ' The loop runs from 0 to Frame inclusive, so it calls
-                ' DecreaseReadingGuideThickness Frame + 1 times. For example, Frame = 3 gives four
-                ' decreases.
-                For i As Integer = 0 To Frame
+                ' DecreaseReadingGuideThickness runs Frame times, undoing each step of the growth.
+                For i As Integer = 1 To Frame
                     DecreaseReadingGuideThickness()
                 Next
                 ' Return counter to zero
@@ -599,9 +597,9 @@ Partial Public NotInheritable Class RulerForm
                             Loop
                         End If
                     Else
-                        ' Like the loop in OnTick, this runs Frame + 1 times. Frame is then
+                        ' Like the loop in OnTick, this runs Frame times. Frame is then
                         ' zeroed, so a later hover starts counting from scratch.
-                        For i As Integer = 0 To Frame
+                        For i As Integer = 1 To Frame
                             DecreaseReadingGuideThickness()
                         Next
                         Frame = 0

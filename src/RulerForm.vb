@@ -159,8 +159,7 @@ Partial Public NotInheritable Class RulerForm
                 sng_com_dpi = NativeMethods.ReadScreenDpi(Me.Handle) / 96.0!
             End If
 
-            ' A malformed position option is ignored. If X parsed before the failure, X keeps the
-            ' parsed value while Y keeps the saved one.
+            ' A malformed position option is ignored: both X and Y keep the saved values.
             Try
                 If cmd_str.Contains(StringDecoder.LookupString(-1266727172)) Then
                     HasCommandArguments = True
@@ -184,13 +183,15 @@ Partial Public NotInheritable Class RulerForm
                     End If
                 End If
             Catch
+                int_posx = My.Settings.LocationX + (curr_pid * 20)
             End Try
 
             ' A position beyond the summed screen extent falls back to the per-instance stagger.
-            If int_posx > SkinManager.LineOffsetX - RulerWidth Then
+            ' The saved size stands for the ruler's, which is set further down.
+            If int_posx > SkinManager.LineOffsetX - My.Settings.Width Then
                 int_posx = curr_pid * 20
             End If
-            If int_posy > SkinManager.LineOffsetY - RulerHeight Then
+            If int_posy > SkinManager.LineOffsetY - My.Settings.Height Then
                 int_posy = curr_pid * 20
             End If
 
@@ -306,8 +307,9 @@ Partial Public NotInheritable Class RulerForm
 
             Me.Location = New Point(SkinManager.WindowLeft, SkinManager.WindowTop)
 
-            Me.Width = My.Computer.Screen.WorkingArea.Width
-            Me.Height = My.Computer.Screen.WorkingArea.Height
+            ' The form reaches from the leftmost, topmost screen to the primary's working area end.
+            Me.Width = My.Computer.Screen.WorkingArea.Right - SkinManager.WindowLeft
+            Me.Height = My.Computer.Screen.WorkingArea.Bottom - SkinManager.WindowTop
 
             ' Both panels stay hidden until the size and guides are set. The ruler is shown again
             ' at 313.
@@ -561,6 +563,8 @@ Partial Public NotInheritable Class RulerForm
             MsgBox(SkinManager.Resources.GetString(StringDecoder.LookupString(-1266727666)),
             MsgBoxStyle.Critical, SkinManager.Resources.GetString(StringDecoder.LookupString(-1266727145)))
             Me.DialogResult = DialogResult.None
+            ' Reported here already, so not again below.
+            bln_skinchanged = False
         End Try
 
 Sel03_20:

@@ -121,7 +121,7 @@ Partial Module SkinManager
         If topMost = True Then
             insertAfter = -1 ' HWND_TOPMOST
         Else
-            insertAfter = 0 ' HWND_TOP
+            insertAfter = -2 ' HWND_NOTOPMOST
         End If
 
         Try
@@ -547,7 +547,7 @@ Partial Module SkinManager
                 linha = reader.ReadLine()
                 reader.Close()
                 reader.Dispose()
-                strFile = linha.Trim
+                strFile = Trim(linha)
             End If
             ' Only a two-character code from the file is accepted. Anything else falls back to the
             ' default value before the late-bound check.
@@ -893,9 +893,9 @@ Partial Module SkinManager
         LoadSkinNames()
 
         ' Somente uma skin disponível
-        If SkinNames.Length = 1 Then
-            ' With a single skin nothing is loaded or saved, and PreviousSkinName keeps its old
-            ' value.
+        If SkinNames Is Nothing OrElse SkinNames.Length = 1 Then
+            ' With no skin file or a single skin nothing is loaded or saved, and PreviousSkinName
+            ' keeps its old value.
             NextSkinName = CurrentSkin.SkinName
             Exit Sub
         End If
@@ -937,11 +937,11 @@ Partial Module SkinManager
         Next
         walker = counter
 
-        ' Precondition: at least one name in SkinNames must report enabled, or this loop and the
-        ' one below never end. Each failed file also shows its message boxes again on every pass.
+        ' Each loop stops after one round of the list; with no skin enabled it ends on the current
+        ' skin (or the first, when the current one is not in the list).
         Do
             walker = (walker + 1) Mod max
-        Loop Until IsSkinEnabled(SkinNames(walker)) = True
+        Loop Until IsSkinEnabled(SkinNames(walker)) = True OrElse walker = counter Mod max
         NextSkinName = SkinNames(walker)
 
         ' Anterior
@@ -949,7 +949,7 @@ Partial Module SkinManager
         Do
             walker = walker - 1
             If walker < 0 Then walker = max - 1
-        Loop Until IsSkinEnabled(SkinNames(walker)) = True
+        Loop Until IsSkinEnabled(SkinNames(walker)) = True OrElse walker = counter Mod max
 
         PreviousSkinName = SkinNames(walker)
 

@@ -45,12 +45,13 @@ Friend NotInheritable Class NativeMethods
     End Function
 
     ''' <summary>
-    ''' The program only changes the Z-order (SWP_NOSIZE Or SWP_NOMOVE): -1 is HWND_TOPMOST.
+    ''' The program only changes the Z-order (SWP_NOSIZE Or SWP_NOMOVE): -1 is HWND_TOPMOST, -2 is
+    ''' HWND_NOTOPMOST, and any other place in the order keeps the topmost state, as in Windows.
     ''' </summary>
     Friend Shared Function SetWindowPos(ByVal hWnd As Integer, ByVal hWndInsertAfter As Integer, ByVal x As Integer, ByVal y As Integer, ByVal cx As Integer, ByVal cy As Integer, ByVal wFlags As Integer) As Integer
         Dim window As Form = TryCast(Control.FromHandle(New IntPtr(hWnd)), Form)
         If window Is Nothing Then Return 0
-        window.TopMost = (hWndInsertAfter = -1)
+        If hWndInsertAfter = -1 OrElse hWndInsertAfter = -2 Then window.TopMost = (hWndInsertAfter = -1)
         Return 1
     End Function
 

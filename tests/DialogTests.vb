@@ -57,6 +57,18 @@ Public Class DialogTests
         Ui.Press(Ruler, Keys.Home)
         Assert.Equal(1, SkinManager.DrawMode)
         Assert.False(Ui.Run(Function() Ruler.ZoomPanel.Visible))
+
+        ' From one factor straight to another, then back to none: the ruler is where it was.
+        Dim start As New Point(120, 60)
+        Ui.Run(Sub() Ruler.RulerPanel.Location = start)
+        For Each factor As Integer In {1, 2, 0}
+            Ui.Answer(Of RegionSelectDialog)(Sub(dialog)
+                                                 dialog.ComboFactor.SelectedIndex = factor
+                                                 dialog.ButtonOK.PerformClick()
+                                             End Sub)
+            Ui.Press(Ruler, Keys.Add)
+        Next
+        Assert.Equal(start, Ui.Run(Function() Ruler.RulerPanel.Location))
     End Sub
 
     <Fact>

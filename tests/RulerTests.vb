@@ -144,6 +144,7 @@ Public Class RulerTests
     <Fact>
     Public Sub RotateFlipAndHomeReset()
         Dim width As Single = CSng(Value("RulerWidth"))
+        Ui.Mouse(Ruler, "OnMouseDown", MouseButtons.Left, 99, 10)
         Ui.Press(Ruler, Keys.Divide)
         Assert.False(SkinManager.IsTracking)
         Assert.Equal(New Size(100, CInt(width)), Ui.Run(Function() Ruler.RulerPanel.Size))
@@ -155,6 +156,9 @@ Public Class RulerTests
         Assert.True(CBool(Value("ScaleOnTop")))
         Assert.Equal(New Size(250, 100), Ui.Run(Function() Ruler.RulerPanel.Size))
         Assert.Equal(SkinManager.MouseAnchor, Location)
+        ' The marker set before the turn is cleared, however often Home is pressed.
+        Ui.Press(Ruler, Keys.Home)
+        Assert.Equal({-1, -1, -1, -1}, {"HoveredGuide", "LeftGuideIndex", "SelectedGuide", "RightGuideIndex"}.Select(Function(name) CInt(Value(name))))
     End Sub
 
     <Fact>
@@ -181,6 +185,52 @@ Public Class RulerTests
         Loop
         Assert.True(SkinManager.IsSaving)
         Ui.Press(Ruler, Keys.I Or Keys.Shift)
+    End Sub
+
+    <Fact>
+    Public Sub AutoExpandTakesBackJustTheStepsItGrewTheGuideBy()
+        SkinManager.IsCompact = True
+        Ui.Press(Ruler, Keys.Divide)
+        Ui.Press(Ruler, Keys.I Or Keys.Shift)
+        Dim hover As Action = Sub()
+                                  Dim icons As Rectangle = CType(Value("PanelBoundsM"), Rectangle)
+                                  Ui.Mouse(Ruler, "OnMouseMove", MouseButtons.None, icons.X + 2, icons.Y + 2)
+                              End Sub
+        Try
+            ' Over the icons a thinner guide grows to 30; the timer's tick takes the steps back.
+            Ui.Run(Sub() Ui.SetField(Ruler, "ReadingGuideThickness", 20))
+            Threading.Thread.Sleep(200)
+            hover()
+            Assert.True(CInt(Value("ReadingGuideThickness")) >= 30)
+            Ui.Run(Sub() Ui.Call_(Ruler, "OnTick", Ruler, EventArgs.Empty))
+            Assert.Equal(20, Value("ReadingGuideThickness"))
+            ' A thicker guide does not grow, and the mouse leaving takes nothing off.
+            Ui.Run(Sub()
+                       Ui.SetField(Ruler, "ReadingGuideThickness", 40)
+                       Ruler.RepaintTimer.Stop()
+                   End Sub)
+            hover()
+            Ui.Mouse(Ruler, "OnMouseMove", MouseButtons.None, 50, 300)
+            Assert.Equal(40, Value("ReadingGuideThickness"))
+        Finally
+            SkinManager.IsCompact = False
+            Ui.Press(Ruler, Keys.I Or Keys.Shift)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub AZoomedLabelIsInsetFromItsSegmentOnceByTheFactor()
+        ' The first segment's label of the second layout starts 22 in, 44 at a factor of 2.
+        Dim left As Integer = Ui.Run(Function()
+                                         Using drawn As New Bitmap(400, 100), g As Graphics = Graphics.FromImage(drawn)
+                                             Ui.SetField(Ruler, "_canvas", g)
+                                             SkinManager.DrawMode = 2
+                                             Ui.Call_(Ruler, "DrawLabel", 50, 0, 2, 1, Brushes.Black)
+                                             SkinManager.DrawMode = 1
+                                             Return Enumerable.Range(0, 400).First(Function(x) Enumerable.Range(0, 100).Any(Function(y) drawn.GetPixel(x, y).A > 0))
+                                         End Using
+                                     End Function)
+        Assert.InRange(left, 44, 50)
     End Sub
 
     <Fact>

@@ -46,6 +46,20 @@ Public Class ScreenTests
     End Sub
 
     <Fact>
+    Public Sub AWindowIsKeptOnTopAndLetGo()
+        Dim mark As Form = ShowMark()
+        Try
+            Dim handle As Integer = Ui.Run(Function() CInt(mark.Handle.ToInt64()))
+            Ui.Run(Sub() SkinManager.SetTopMost(handle, True))
+            Assert.True(Ui.Run(Function() mark.TopMost))
+            Ui.Run(Sub() SkinManager.SetTopMost(handle, False))
+            Assert.False(Ui.Run(Function() mark.TopMost))
+        Finally
+            Ui.Run(Sub() mark.Dispose())
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub TheDesktopCaptureIsTheScreenWithWhatIsOnIt()
         Dim mark As Form = ShowMark()
         Try

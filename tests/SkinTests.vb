@@ -58,6 +58,14 @@ Public Class SkinTests
         SkinManager.CurrentSkin.SkinName = "c"
         SkinManager.ComputeAdjacentSkins()
         Assert.Equal({"a", "a"}, {SkinManager.NextSkinName, SkinManager.PreviousSkinName})
+        ' With none enabled the search ends on the current skin.
+        SkinManager.SkinNames = {"b"}
+        SkinManager.CurrentSkin.SkinName = "b"
+        Assert.True(Threading.Tasks.Task.Run(AddressOf SkinManager.ComputeAdjacentSkins).Wait(5000))
+        Assert.Equal({"b", "b"}, {SkinManager.NextSkinName, SkinManager.PreviousSkinName})
+        ' The next skin of the settings dialog, when the folder lists no skin file.
+        SkinManager.SelectNextSkin()
+        Assert.Equal("b", SkinManager.NextSkinName)
         SkinManager.SkinNames = Nothing
     End Sub
 
