@@ -7,10 +7,10 @@ Public Class BackdropForm
 
         BringToFront()
         ' Replaces the designer's fixed 0.5 opacity with the user's setting.
-        Opacity = ei.Ghost_TaskBarOpacity
+        Opacity = BackdropSettings.Ghost_TaskBarOpacity
 
         ' Tile if the flag is set or the file is "uPICTURE"; otherwise stretch.
-        If ei.Ghost_SteadOfImage = True OrElse ei.Ghost_ImageFile = "uPICTURE" Then
+        If BackdropSettings.Ghost_SteadOfImage = True OrElse BackdropSettings.Ghost_ImageFile = "uPICTURE" Then
             BackgroundImageLayout = ImageLayout.Tile
             Application.DoEvents()
         Else
@@ -18,7 +18,7 @@ Public Class BackdropForm
             Application.DoEvents()
         End If
 
-        BackgroundImage = New Bitmap(ei.Ghost_GhostImage)
+        BackgroundImage = New Bitmap(BackdropSettings.Ghost_GhostImage)
 
 
     End Sub

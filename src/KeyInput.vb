@@ -1,6 +1,6 @@
 Friend Module KeyInput
 
-    Friend Sub WriteLogEntry(ByVal text As String)
+    Friend Sub SendKeystrokes(ByVal text As String)
         SendKeys.SendWait(text)
     End Sub
 

@@ -17,7 +17,7 @@ Friend NotInheritable Class NativeMethods
 
     Friend Declare Function GetAsyncKeyState Lib "user32" (ByVal vKey As Integer) As Short
     Friend Declare Function SetWindowPos Lib "user32" (ByVal hWnd As Integer, ByVal hWndInsertAfter As Integer, ByVal x As Integer, ByVal y As Integer, ByVal cx As Integer, ByVal cy As Integer, ByVal wFlags As Integer) As Integer
-    Friend Declare Function ReadScreenDpi Lib "user32" Alias "GetDpiForWindow" (ByVal hWnd As IntPtr) As Integer
+    Friend Declare Function GetDpiForWindow Lib "user32" (ByVal hWnd As IntPtr) As Integer
     Friend Declare Function SetProcessWorkingSetSize Lib "kernel32" (ByVal hProcess As IntPtr, ByVal dwMinimumWorkingSetSize As IntPtr, ByVal dwMaximumWorkingSetSize As IntPtr) As Boolean
     Friend Declare Function GetDC Lib "user32" (ByVal hWnd As IntPtr) As IntPtr
     Friend Declare Function GetPixel Lib "gdi32" (ByVal hdc As IntPtr, ByVal x As Integer, ByVal y As Integer) As Integer

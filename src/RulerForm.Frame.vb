@@ -263,8 +263,8 @@ Partial Public NotInheritable Class RulerForm
                 ' IsFullScreen is True only during these two calls. If either call throws, the
                 ' reset is skipped and the flag stays True.
                 IsFullScreen = True
-                DrawCaretMarks()
-                DrawFibonacciGrid()
+                DrawTickMarks()
+                DrawGuideLines()
                 IsFullScreen = False
             End If
         Catch ex As Exception
@@ -316,7 +316,7 @@ Partial Public NotInheritable Class RulerForm
     ''' The empty Catch swallows every error, so a failed measure or draw leaves no label and shows
     ''' no message.
     ''' </summary>
-    Private Sub DrawLabels()
+    Private Sub DrawLengthLabel()
         Try
             Dim textHeight As Integer, textOffset As Integer, label As String
             Dim textSize As SizeF

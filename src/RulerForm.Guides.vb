@@ -1,7 +1,7 @@
 Partial Public NotInheritable Class RulerForm
     Inherits Form
 
-    Private Sub DrawFibonacciGrid()
+    Private Sub DrawGuideLines()
         Dim markerPos As Integer
         Dim markerLevel As Integer
         Dim canvasPos As Integer
@@ -175,9 +175,9 @@ Partial Public NotInheritable Class RulerForm
             ' index and count tell DrawLabel where the label goes within the segment.
             For bandIndex = 1 To bandCount
                 If (SkinManager.IsTracking AndAlso LeftToRightHor) OrElse (SkinManager.IsNotTracking AndAlso LeftToRightVer) Then
-                    ExtractLargest(bandPos, bandColor)
-                Else
                     ExtractSmallest(bandPos, bandColor)
+                Else
+                    ExtractLargest(bandPos, bandColor)
                 End If
                 DrawLabel(bandPos, level, bandCount, bandIndex, New System.Drawing.SolidBrush(bandColor))
             Next
@@ -189,7 +189,7 @@ Partial Public NotInheritable Class RulerForm
         System.Array.Clear(RulerSegments, 0, RulerSegments.Length)
     End Sub
 
-    Private Sub ExtractSmallest(ByRef position As Integer, ByRef color As Color)
+    Private Sub ExtractLargest(ByRef position As Integer, ByRef color As Color)
         Dim i As Integer
         Dim j As Integer
 
@@ -215,7 +215,7 @@ Partial Public NotInheritable Class RulerForm
 
     End Sub
 
-    Private Sub ExtractLargest(ByRef position As Integer, ByRef color As Color)
+    Private Sub ExtractSmallest(ByRef position As Integer, ByRef color As Color)
         Dim i As Integer
         Dim j As Integer
         Dim extreme As Integer = Integer.MaxValue

@@ -17,10 +17,10 @@ Partial Public NotInheritable Class RulerForm
             ' When no skins are found, four are created and saved. Then the list is read again so
             ' that SkinNames is filled for the loop below.
             If SkinManager.SkinNames Is Nothing Then
-                SelectSkin(StringDecoder.LookupString(-1266725726))
-                SelectSkin(StringDecoder.LookupString(-1266727677))
-                SelectSkin(StringDecoder.LookupString(-1266727576))
-                SelectSkin(StringDecoder.LookupString(-1266727585))
+                CreateDefaultSkin(StringDecoder.LookupString(-1266725726))
+                CreateDefaultSkin(StringDecoder.LookupString(-1266727677))
+                CreateDefaultSkin(StringDecoder.LookupString(-1266727576))
+                CreateDefaultSkin(StringDecoder.LookupString(-1266727585))
                 SkinManager.CurrentSkin.SkinName = StringDecoder.LookupString(-1266725726)
                 SkinManager.NextSkinName = StringDecoder.LookupString(-1266727576)
                 SkinManager.LoadSkinNames()
@@ -66,7 +66,7 @@ Partial Public NotInheritable Class RulerForm
 
     End Sub
 
-    Private Sub SelectSkin(ByVal skinName As String)
+    Private Sub CreateDefaultSkin(ByVal skinName As String)
         ' The name is cleared before the defaults are reset, then set again. The skin is written
         ' to disk as soon as its images are loaded.
         SkinManager.CurrentSkin.SkinName = String.Empty
@@ -91,8 +91,8 @@ Partial Public NotInheritable Class RulerForm
             IsReady = False
             IsStarted = False
 
-            ' A Boolean compared with 0 is true when SkinFileCreated is False.
-            If SkinFileCreated = 0 Then
+            ' A Boolean compared with 0 is true when ExitSignalCreated is False.
+            If ExitSignalCreated = 0 Then
                 If SettingsHolder.Settings.ConfirmOnExit Then
 
                     If 1 = SkinManager.DrawMode Then
@@ -248,7 +248,7 @@ Partial Public NotInheritable Class RulerForm
                 Case Keys.I
                     'Switch the reading guide on and off.
                     If e.Shift = False And SkinManager.IsLoaded = False Then
-                        ToggleLock()
+                        FlipScaleSide()
                     Else
                         SkinManager.IsLoaded = Not SkinManager.IsLoaded
                         RefreshGuides()
@@ -276,9 +276,9 @@ Partial Public NotInheritable Class RulerForm
 
                 Case Keys.O
                     If e.Shift Then
-                        SetOpacityMode(True)
+                        SelectAdjacentSkin(True)
                     Else
-                        SetOpacityMode(False)
+                        SelectAdjacentSkin(False)
                     End If
 
                 Case Keys.X
@@ -286,7 +286,7 @@ Partial Public NotInheritable Class RulerForm
                     SaveAndExit()
 
                 Case Keys.Add, Keys.Oemplus
-                    ToggleLaunch()
+                    Magnify()
 
                 Case Keys.Subtract
                     MinimizeWindow()
@@ -522,20 +522,20 @@ Partial Public NotInheritable Class RulerForm
 
     'Recalculate values for display of zones.
     Private Sub RefreshGuides()
-        ' Static, so it remembers whether the guide was already shown. EnableAutoExpand and
-        ' DisableAutoExpand then run only when the guide is switched on or off, not on every
+        ' Static, so it remembers whether the guide was already shown. EnterReadingGuide and
+        ' LeaveReadingGuide then run only when the guide is switched on or off, not on every
         ' refresh.
-        Static IsShowingBalloon As Boolean = False     'Have the shades been darkened in order to calculate area?
+        Static WasGuideShown As Boolean = False     'Have the shades been darkened in order to calculate area?
 
         'Measuring area?
         If SkinManager.IsLoaded Then
             'Going into area measure
-            If IsShowingBalloon = False Then
+            If WasGuideShown = False Then
                 'Darken shades
-                EnableAutoExpand()
+                EnterReadingGuide()
             End If
 
-            IsShowingBalloon = True
+            WasGuideShown = True
 
             'Make sure the reading guide will be as extensive
             'as possible.
@@ -547,9 +547,9 @@ Partial Public NotInheritable Class RulerForm
                 RulerWidth = ReadingGuideThickness + 10
             End If
         Else
-            If IsShowingBalloon Then
-                IsShowingBalloon = False
-                DisableAutoExpand()
+            If WasGuideShown Then
+                WasGuideShown = False
+                LeaveReadingGuide()
             End If
 
             If SkinManager.IsTracking Then
@@ -564,7 +564,7 @@ Partial Public NotInheritable Class RulerForm
     End Sub
 
     'Darken both shades of color
-    Private Sub EnableAutoExpand()
+    Private Sub EnterReadingGuide()
         'Store the current position of zero in
         'case the user wants to return to the
         'original position before leaving the
@@ -573,13 +573,13 @@ Partial Public NotInheritable Class RulerForm
 
         'Darken zero.
         IsPainting = IsLoading
-        ' IsPainting keeps the previous IsLoading value so that DisableAutoExpand can put it back.
+        ' IsPainting keeps the previous IsLoading value so that LeaveReadingGuide can put it back.
         IsLoading = False
 
     End Sub
 
     'Lighten both shades of color
-    Private Sub DisableAutoExpand()
+    Private Sub LeaveReadingGuide()
         'Restore original shade of color
         RestoreGuidePositions()
         IsLoading = IsPainting

@@ -50,7 +50,7 @@ Partial Public NotInheritable Class RulerForm
                     RefreshDisplay()
 
                 Else
-                    ToggleLock()
+                    FlipScaleSide()
                 End If
 
                 Return
@@ -65,13 +65,13 @@ Partial Public NotInheritable Class RulerForm
 
             pt = e.Location
             If ContainsPoint(pt, PanelBoundsK) = True Then
-                SetOpacityMode(True)
+                SelectAdjacentSkin(True)
                 Return
             End If
 
             pt = e.Location
             If ContainsPoint(pt, PanelBoundsG) = True Then
-                ToggleLaunch()
+                Magnify()
                 Return
             End If
 
@@ -150,7 +150,7 @@ Partial Public NotInheritable Class RulerForm
 
                 tmp = e.Location
                 If ContainsPoint(tmp, PanelBoundsK) = True Then
-                    SetOpacityMode(False)
+                    SelectAdjacentSkin(False)
                     Return
                 End If
 
@@ -441,7 +441,7 @@ tag03:
 
     End Sub
 
-    Private Sub ToggleLock()
+    Private Sub FlipScaleSide()
 
         ScaleOnTop = Not ScaleOnTop
 
@@ -608,14 +608,14 @@ tag03:
 
 #Region "Alter Opacity"
 
-    Private Sub SetOpacityMode(ByVal forward As Boolean)
+    Private Sub SelectAdjacentSkin(ByVal forward As Boolean)
 
-        Static ClickCount As Integer = -1
-        If ClickCount = -1 Then
-            ClickCount = SkinManager.CurrentSkin.OpacityLevel
+        Static LastOpacity As Integer = -1
+        If LastOpacity = -1 Then
+            LastOpacity = SkinManager.CurrentSkin.OpacityLevel
         End If
-        If ClickCount < 1 Then
-            ClickCount = 0
+        If LastOpacity < 1 Then
+            LastOpacity = 0
         End If
         If forward = True AndAlso SkinManager.CurrentSkin.SkinName = SkinManager.NextSkinName Then
             Return
@@ -653,7 +653,7 @@ tag03:
 
             RefreshDisplay()
 
-            If SkinManager.DrawMode > 1 AndAlso SkinManager.CurrentSkin.OpacityLevel <> ClickCount Then
+            If SkinManager.DrawMode > 1 AndAlso SkinManager.CurrentSkin.OpacityLevel <> LastOpacity Then
                 If SkinManager.CurrentSkin.OpacityLevel = 1.0 Then
                     My.Forms.BackdropForm.Hide()
                 Else
@@ -663,7 +663,7 @@ tag03:
                 End If
             End If
 
-            ClickCount = SkinManager.CurrentSkin.OpacityLevel
+            LastOpacity = SkinManager.CurrentSkin.OpacityLevel
 
         Catch ex As Exception
             MsgBox(ex.TargetSite.Name & StringDecoder.LookupString(-1266727503) & ex.Message, MsgBoxStyle.Critical, SkinManager.Resources.GetString(StringDecoder.LookupString(-1266727145)))
@@ -678,9 +678,9 @@ tag03:
 
 #Region "Using Built-in Ruler"
 
-    Private Sub ToggleLaunch()
+    Private Sub Magnify()
 
-        If HasSkinFile = True Then
+        If HasCompanion = True Then
             StartOrFocusTarget()
         Else
             SelectRegionAndZoom()
@@ -692,10 +692,10 @@ tag03:
 
         If Process.GetProcessesByName(StringDecoder.LookupString(-1266727758)).Length > 0 Then
             SetProcessPriority(ProcessPriorityClass.High)
-            KeyInput.WriteLogEntry(StringDecoder.LookupString(-1266727776))
+            KeyInput.SendKeystrokes(StringDecoder.LookupString(-1266727776))
             SetProcessPriority(ProcessPriorityClass.Normal)
         Else
-            Process.Start(SkinFilePath)
+            Process.Start(CompanionPath)
             Threading.Thread.Sleep(250)
         End If
 

@@ -152,7 +152,7 @@ Partial Public NotInheritable Class RulerForm
     ''' number of each 100, counted from the zero end and magnified by DrawMode. A value sits on
     ''' the pixel that a click sets it with. The length label follows when IsTopmost is on.
     ''' </summary>
-    Private Sub DrawCaretMarks()
+    Private Sub DrawTickMarks()
         Dim tickPen As New Pen(SkinManager.CurrentSkin.BorderColor)
         Dim numberBrush As New SolidBrush(SkinManager.CurrentSkin.NumbersColour)
         Dim length As Integer = CInt(If(SkinManager.IsTracking, RulerWidth, RulerHeight))
@@ -195,7 +195,7 @@ Partial Public NotInheritable Class RulerForm
         Next
 
         If SkinManager.IsTopmost Then
-            DrawLabels()
+            DrawLengthLabel()
         End If
     End Sub
 

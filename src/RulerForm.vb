@@ -47,13 +47,13 @@ Partial Public NotInheritable Class RulerForm
     Private IsDirtyRender As Boolean
     Dim IsSkinPending As Boolean = False
     Private HasCommandArguments As Boolean = False
-    Private HasSkinFile As Boolean
-    Private SkinFilePath As String = String.Empty
-    Private SecondarySkinPath As String = StringDecoder.LookupString(-1266727074)
-    Private PrimarySkinPath As String = StringDecoder.LookupString(-1266727244)
-    Private SkinWatchFolder As String = String.Empty
-    Private SkinWatchFileName As String = String.Empty
-    Private SkinFileCreated As Boolean = False
+    Private HasCompanion As Boolean
+    Private CompanionPath As String = String.Empty
+    Private SecondaryCompanionPath As String = StringDecoder.LookupString(-1266727074)
+    Private PrimaryCompanionPath As String = StringDecoder.LookupString(-1266727244)
+    Private ExitSignalFolder As String = String.Empty
+    Private ExitSignalPath As String = String.Empty
+    Private ExitSignalCreated As Boolean = False
     Private OriginPoint As Point = New Point(0, 0)
     ''' <summary>
     ''' Field initialisers run before InitializeComponent in New, so this holds the default form
@@ -156,7 +156,7 @@ Partial Public NotInheritable Class RulerForm
                 HasCommandArguments = True
                 ' The DPI factor is relative to 96. At 144 DPI it is 1.5, and it also scales the
                 ' width and height options.
-                sng_com_dpi = NativeMethods.ReadScreenDpi(Me.Handle) / 96.0!
+                sng_com_dpi = NativeMethods.GetDpiForWindow(Me.Handle) / 96.0!
             End If
 
             ' A malformed position option is ignored: both X and Y keep the saved values.
@@ -386,10 +386,10 @@ Partial Public NotInheritable Class RulerForm
 
             ' The exit signal is watched only when at least one command option was recognised.
             If HasCommandArguments = True Then
-                WatchSkinFolder()
+                WatchExitSignal()
             End If
 
-            ResolveSkinFile()
+            ResolveCompanionPath()
 
         Catch ex As Exception
             ' The error is shown as the failing method name plus the message, and the form stays
@@ -400,33 +400,33 @@ Partial Public NotInheritable Class RulerForm
         End Try
     End Sub
 
-    Private Sub ResolveSkinFile()
-        ' The primary path wins over the secondary. If neither exists, SkinFilePath keeps its
+    Private Sub ResolveCompanionPath()
+        ' The primary path wins over the secondary. If neither exists, CompanionPath keeps its
         ' earlier value.
-        If File.Exists(PrimarySkinPath) Then
-            SkinFilePath = PrimarySkinPath
-        ElseIf File.Exists(SecondarySkinPath) Then
-            SkinFilePath = SecondarySkinPath
+        If File.Exists(PrimaryCompanionPath) Then
+            CompanionPath = PrimaryCompanionPath
+        ElseIf File.Exists(SecondaryCompanionPath) Then
+            CompanionPath = SecondaryCompanionPath
         End If
-        HasSkinFile = SkinFilePath.Length > 0
+        HasCompanion = CompanionPath.Length > 0
     End Sub
 
-    Private Sub WatchSkinFolder()
+    Private Sub WatchExitSignal()
 
         Try
-            Me.SkinWatchFolder = System.IO.Path.GetTempPath
-            Me.SkinWatchFileName = SkinWatchFolder & StringDecoder.LookupString(-1266727512)
+            Me.ExitSignalFolder = System.IO.Path.GetTempPath
+            Me.ExitSignalPath = ExitSignalFolder & StringDecoder.LookupString(-1266727512)
             ' Only a newly created file with this exact name in the temp folder triggers exit. A
             ' file already present at start does nothing.
             Dim fileWatcher As New FileSystemWatcher With {
-                .Path = SkinWatchFolder,
+                .Path = ExitSignalFolder,
                 .IncludeSubdirectories = False,
                 .Filter = StringDecoder.LookupString(-1266727512),
                 .SynchronizingObject = Me
             }
             ' SynchronizingObject runs this on the UI thread, which owns the window it hides.
             AddHandler fileWatcher.Created, Sub(sender As Object, e As System.IO.FileSystemEventArgs)
-                                                Me.SkinFileCreated = True
+                                                Me.ExitSignalCreated = True
                                                 SaveAndExit()
                                             End Sub
             fileWatcher.EnableRaisingEvents = True

@@ -55,7 +55,7 @@ Friend NotInheritable Class NativeMethods
         Return 1
     End Function
 
-    Friend Shared Function ReadScreenDpi(ByVal hWnd As IntPtr) As Integer
+    Friend Shared Function GetDpiForWindow(ByVal hWnd As IntPtr) As Integer
         Using g As Graphics = Graphics.FromHwnd(hWnd)
             Return CInt(g.DpiX)
         End Using

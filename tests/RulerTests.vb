@@ -126,7 +126,7 @@ Public Class RulerTests
     Public Sub LabelsOfASegmentComeOutInOrderAlongTheScale()
         Dim taken As New List(Of Integer)
         Ui.Run(Sub()
-                   For Each name As String In {"ExtractLargest", "ExtractSmallest"}
+                   For Each name As String In {"ExtractSmallest", "ExtractLargest"}
                        Ui.Call_(Ruler, "ClearLevels")
                        Ui.Call_(Ruler, "AddLevel", 250, Color.Red)
                        Ui.Call_(Ruler, "AddLevel", 120, Color.Blue)

@@ -1,7 +1,7 @@
 ''' <summary>
 ''' The backdrop form's settings, answered from the program's own state: the current skin.
 ''' </summary>
-Friend Module ei
+Friend Module BackdropSettings
 
     Friend ReadOnly Property Ghost_TaskBarOpacity As Double
         Get
