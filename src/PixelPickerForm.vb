@@ -26,9 +26,9 @@ Partial Public NotInheritable Class PixelPickerForm
     End Sub
 
     Private Sub pbMagnifier_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles pbMagnifier.MouseDown
-        Dim hDCDespktop As IntPtr = NativeMethods.GetDC(IntPtr.Zero)
-        Dim pixel = NativeMethods.GetPixel(hDCDespktop, Cursor.Position.X, Cursor.Position.Y)
-        NativeMethods.ReleaseDC(IntPtr.Zero, hDCDespktop)
+        Dim hDCDesktop As IntPtr = NativeMethods.GetDC(IntPtr.Zero)
+        Dim pixel = NativeMethods.GetPixel(hDCDesktop, Cursor.Position.X, Cursor.Position.Y)
+        NativeMethods.ReleaseDC(IntPtr.Zero, hDCDesktop)
         ' GetPixel returns a COLORREF laid out as 0x00BBGGRR, so red is the low byte; 0x00FF8000
         ' gives r=0, g=128, b=255.
         Dim r As Integer = pixel And 255

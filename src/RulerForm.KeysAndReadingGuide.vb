@@ -91,8 +91,7 @@ Partial Public NotInheritable Class RulerForm
             IsReady = False
             IsStarted = False
 
-            ' A Boolean compared with 0 is true when ExitSignalCreated is False.
-            If ExitSignalCreated = 0 Then
+            If ExitSignalCreated = False Then
                 If SettingsHolder.Settings.ConfirmOnExit Then
 
                     If 1 = SkinManager.DrawMode Then
@@ -183,7 +182,7 @@ Partial Public NotInheritable Class RulerForm
                 Case Keys.ControlKey
 
                     'Help balloons
-                    If NativeMethods.GetAsyncKeyState(162) <> 0 Then
+                    If NativeMethods.GetAsyncKeyState(Keys.LControlKey) <> 0 Then
                         If SkinManager.IsTracking Then
                             SkinManager.IsRunning = Not SkinManager.IsRunning
                         Else
@@ -409,8 +408,8 @@ Partial Public NotInheritable Class RulerForm
         'Did a bump occur.
         Dim bumped As Boolean = False
 
-        Static LastAutoExpireTime As DateTime = Now()
-        Static AutoExpireInterval As Double = 1
+        Static LastIncreaseTime As DateTime = Now()
+        Static IncreaseStep As Double = 1
         Dim limit As Integer
 
         ' The limit is half the height (the width on a vertical ruler) of the screen that contains
@@ -422,15 +421,15 @@ Partial Public NotInheritable Class RulerForm
             ' Presses less than 100 ms apart grow the step by 0.5 each time, and a slower press
             ' resets it to 1. The Double sum is rounded back to Integer with ties to even, so from
             ' 10 a step of 1.5 gives 12, but from 11 it also gives 12.
-            If CInt(Int((Now - LastAutoExpireTime).TotalMilliseconds)) < 100 Then
-                AutoExpireInterval = AutoExpireInterval + 0.5
+            If CInt(Int((Now - LastIncreaseTime).TotalMilliseconds)) < 100 Then
+                IncreaseStep = IncreaseStep + 0.5
             Else
-                AutoExpireInterval = 1
+                IncreaseStep = 1
             End If
 
-            ReadingGuideThickness += AutoExpireInterval
+            ReadingGuideThickness += IncreaseStep
 
-            LastAutoExpireTime = Now
+            LastIncreaseTime = Now
             ' A fast step can overshoot, so the thickness is clamped to the limit.
             If ReadingGuideThickness > limit Then
                 ReadingGuideThickness = limit
@@ -456,22 +455,22 @@ Partial Public NotInheritable Class RulerForm
         'Did a bump occur.
         Dim bumped As Boolean = False
 
-        Static LastSkinCheckTime As DateTime = Now()
-        Static SkinCheckInterval As Double = 1
+        Static LastDecreaseTime As DateTime = Now()
+        Static DecreaseStep As Double = 1
 
         'Is there space to bump into?
         If 0 < ReadingGuideThickness Then
             ' This uses the same acceleration as the increase: repeats under 100 ms add 0.5 to the
             ' step, and a slower press resets it to 1.
-            If CInt(Int((Now - LastSkinCheckTime).TotalMilliseconds)) < 100 Then
-                SkinCheckInterval = SkinCheckInterval + 0.5
+            If CInt(Int((Now - LastDecreaseTime).TotalMilliseconds)) < 100 Then
+                DecreaseStep = DecreaseStep + 0.5
             Else
-                SkinCheckInterval = 1
+                DecreaseStep = 1
             End If
 
-            ReadingGuideThickness -= SkinCheckInterval
+            ReadingGuideThickness -= DecreaseStep
 
-            LastSkinCheckTime = Now
+            LastDecreaseTime = Now
             ' An accelerated step can go below zero, so the thickness is clamped to 0.
             If ReadingGuideThickness < 0 Then
                 ReadingGuideThickness = 0

@@ -6,9 +6,9 @@ Partial Public NotInheritable Class RulerForm
     ''' <summary>
     ''' Last tooltip text set, used to skip redundant SetToolTip calls.
     ''' </summary>
-    Private LastCommandLine As String
+    Private LastToolTipText As String
 
-    Private Sub DrawLabel(ByVal x As Integer, ByVal y As Integer, ByVal format As Integer, ByVal mark As Integer, ByVal br As Brush)
+    Private Sub DrawLabel(ByVal x As Integer, ByVal y As Integer, ByVal labelCount As Integer, ByVal mark As Integer, ByVal br As Brush)
         Try
             If SkinManager.IsTracking Then
                 ' Horizontal labels must satisfy 0 < x <= RulerWidth, while vertical ones also
@@ -94,9 +94,9 @@ Partial Public NotInheritable Class RulerForm
 
             Dim pos_x_text_start As Integer
             Dim str_MeasureString As SizeF
-            ' format chooses the label layout. Formats 2 to 5 take mark to choose among up to five
-            ' positions within a segment. Any other format draws nothing.
-            Select Case format
+            ' labelCount chooses the label layout. Counts 2 to 5 take mark to choose among up to five
+            ' positions within a segment. Any other labelCount draws nothing.
+            Select Case labelCount
                 Case 1
                     Dim cor_pos_y As Integer = 0
                     If SkinManager.IsTracking Then
@@ -505,7 +505,7 @@ Partial Public NotInheritable Class RulerForm
         IsDragging = False
         If SkinManager.IsCompact Then
 
-            Dim cmTCUsed As Boolean = False
+            Dim layoutChanged As Boolean = False
             If Frame > 0 Then
                 ' DecreaseReadingGuideThickness runs Frame times, undoing each step of the growth.
                 For i As Integer = 1 To Frame
@@ -513,7 +513,7 @@ Partial Public NotInheritable Class RulerForm
                 Next
                 ' Return counter to zero
                 Frame = 0
-                cmTCUsed = True
+                layoutChanged = True
             End If
             ' 20 is the expanded value set while hovering a panel in ShowToolTip. Dropping back to
             ' 10 and copying it to ArrowStep keeps ShowToolTip from seeing a change and repeating
@@ -521,9 +521,9 @@ Partial Public NotInheritable Class RulerForm
             If SkinManager.DpiSetting = 20 Then
                 SkinManager.DpiSetting = 10
                 ArrowStep = SkinManager.DpiSetting
-                cmTCUsed = True
+                layoutChanged = True
             End If
-            If cmTCUsed Then
+            If layoutChanged Then
                 UpdateHandleRects()
                 RefreshDisplay()
                 RedrawCanvas()
@@ -686,21 +686,21 @@ Partial Public NotInheritable Class RulerForm
                                 pos = e.Location
                                 If ContainsPoint(pos, PanelBoundsK) Then
 
-                                    Dim str_cursor As String = SkinManager.GetLocalizedSkinName(SkinManager.CurrentSkin.Name)
-                                    Dim str_vert As String = SkinManager.GetLocalizedSkinName(SkinManager.NextSkinName)
-                                    Dim str_hor As String = SkinManager.GetLocalizedSkinName(SkinManager.PreviousSkinName)
+                                    Dim currentSkinTitle As String = SkinManager.GetLocalizedSkinName(SkinManager.CurrentSkin.Name)
+                                    Dim nextSkinTitle As String = SkinManager.GetLocalizedSkinName(SkinManager.NextSkinName)
+                                    Dim previousSkinTitle As String = SkinManager.GetLocalizedSkinName(SkinManager.PreviousSkinName)
                                     ' Skin names are filled into a placeholder. When the current
                                     ' skin equals the next, only the next skin is named. When next
                                     ' and previous match, only the previous is named. Otherwise
                                     ' the current skin is named and both others are listed.
                                     If SkinManager.CurrentSkin.Name = SkinManager.NextSkinName Then
-                                        format_1_mark = SkinManager.Resources.GetString(StringDecoder.LookupString(-1266713644)).Replace(StringDecoder.LookupString(-1266713655), str_vert)
+                                        format_1_mark = SkinManager.Resources.GetString(StringDecoder.LookupString(-1266713644)).Replace(StringDecoder.LookupString(-1266713655), nextSkinTitle)
                                     ElseIf SkinManager.NextSkinName = SkinManager.PreviousSkinName Then
-                                        format_1_mark = SkinManager.Resources.GetString(StringDecoder.LookupString(-1266713661)).Replace(StringDecoder.LookupString(-1266713655), str_hor)
+                                        format_1_mark = SkinManager.Resources.GetString(StringDecoder.LookupString(-1266713661)).Replace(StringDecoder.LookupString(-1266713655), previousSkinTitle)
                                     Else
-                                        format_1_mark = SkinManager.Resources.GetString(StringDecoder.LookupString(-1266713804)).Replace(StringDecoder.LookupString(-1266713655), str_cursor)
-                                        format_2_mark = StringDecoder.LookupString(-1266722270) & str_hor & StringDecoder.LookupString(-1266722270)
-                                        format_3_mark = StringDecoder.LookupString(-1266722270) & str_vert & StringDecoder.LookupString(-1266722270)
+                                        format_1_mark = SkinManager.Resources.GetString(StringDecoder.LookupString(-1266713804)).Replace(StringDecoder.LookupString(-1266713655), currentSkinTitle)
+                                        format_2_mark = StringDecoder.LookupString(-1266722270) & previousSkinTitle & StringDecoder.LookupString(-1266722270)
+                                        format_3_mark = StringDecoder.LookupString(-1266722270) & nextSkinTitle & StringDecoder.LookupString(-1266722270)
                                     End If
                                 Else
                                     pos = e.Location
@@ -749,7 +749,7 @@ Partial Public NotInheritable Class RulerForm
                     format_1_mark = String.Empty
                     format_3_mark = String.Empty
                     format_2_mark = String.Empty
-                    LastCommandLine = format_1_mark
+                    LastToolTipText = format_1_mark
                     RulerToolTip().SetToolTip(RulerCanvas(), format_1_mark)
                     Exit Sub
                 End If
@@ -787,11 +787,11 @@ Partial Public NotInheritable Class RulerForm
             format_3_mark = format_3_mark & StringDecoder.LookupString(-1266727503)
             format_1_mark = format_1_mark & format_2_mark & format_4_mark & format_3_mark
             format_1_mark = format_1_mark.Trim()
-            ' LastCommandLine caches the shown text, so SetToolTip is called only when the text
+            ' LastToolTipText caches the shown text, so SetToolTip is called only when the text
             ' actually changes, not on every mouse move.
-            If format_1_mark <> LastCommandLine Then
+            If format_1_mark <> LastToolTipText Then
                 RulerToolTip().SetToolTip(RulerCanvas(), format_1_mark)
-                LastCommandLine = format_1_mark
+                LastToolTipText = format_1_mark
             End If
 
         Catch ex As Exception
@@ -805,9 +805,9 @@ Partial Public NotInheritable Class RulerForm
 
             ' Working set in KiB. For example, 8,388,608 bytes gives 8192. Below 5000 KiB there is
             ' nothing worth trimming.
-            Dim Mp1 As Integer = CType(Int(Process.GetCurrentProcess().WorkingSet64 / 1024), Int32)
+            Dim workingSetKb As Integer = CType(Int(Process.GetCurrentProcess().WorkingSet64 / 1024), Int32)
 
-            If Mp1 < 5000 Then
+            If workingSetKb < 5000 Then
 
                 Exit Sub
 

@@ -191,21 +191,21 @@ Partial Public NotInheritable Class RulerForm
                 If ContainsPoint(tmp, PanelBoundsC) = False Then
                     tmp = e.Location
                     If ContainsPoint(tmp, PanelBoundsD) = False Then
-                        GoTo tag03
+                        GoTo BeginDrag
                     End If
                 End If
 
                 ' Getting muli monitor displayable.
-                Dim tt As Integer
-                Dim td As Integer
-                tt = System.Windows.Forms.Screen.AllScreens.Sum(Function(den) den.Bounds.Width)
-                td = System.Windows.Forms.Screen.AllScreens.Sum(Function(dep) dep.Bounds.Height)
+                Dim totalWidth As Integer
+                Dim totalHeight As Integer
+                totalWidth = System.Windows.Forms.Screen.AllScreens.Sum(Function(den) den.Bounds.Width)
+                totalHeight = System.Windows.Forms.Screen.AllScreens.Sum(Function(dep) dep.Bounds.Height)
 
-                Dim imageChoice As New Bitmap(tt, td)
+                Dim screenImage As New Bitmap(totalWidth, totalHeight)
 
-                Dim graphicChoice As Graphics = Graphics.FromImage(imageChoice)
+                Dim screenGraphics As Graphics = Graphics.FromImage(screenImage)
                 Try
-                    graphicChoice.CopyFromScreen(SystemInformation.VirtualScreen.X, SystemInformation.VirtualScreen.Y, 0, 0, SystemInformation.VirtualScreen.Size)
+                    screenGraphics.CopyFromScreen(SystemInformation.VirtualScreen.X, SystemInformation.VirtualScreen.Y, 0, 0, SystemInformation.VirtualScreen.Size)
 
                     Dim ptTemp As Point = RulerPicture.Location
                     Dim xx As Integer = ptTemp.X
@@ -215,7 +215,7 @@ Partial Public NotInheritable Class RulerForm
                     Dim change As Boolean = False
 
                     ' Changing.
-                    Dim positive As Integer
+                    Dim direction As Integer
                     Dim hb As Integer
                     Dim hc As Integer
                     Dim hd As Integer
@@ -224,28 +224,28 @@ Partial Public NotInheritable Class RulerForm
                     ptTemp = e.Location
                     If ContainsPoint(ptTemp, PanelBoundsD) = True Then
                         If SkinManager.IsTracking = True Then
-                            positive = 1
+                            direction = 1
                             ptTemp = RulerPicture.Location
                             hb = ptTemp.X + RulerWidth + 1
                             ptTemp = RulerPicture.Location
                             hc = ptTemp.Y
-                            hd = imageChoice.Width
+                            hd = screenImage.Width
                             hf = hc
                         Else
-                            positive = 1
+                            direction = 1
                             ptTemp = RulerPicture.Location
                             hb = ptTemp.X
                             ptTemp = RulerPicture.Location
                             hc = ptTemp.Y + RulerHeight + 1
                             hd = hb
-                            hf = imageChoice.Height
+                            hf = screenImage.Height
                         End If
                     End If
 
                     ptTemp = e.Location
                     If ContainsPoint(ptTemp, PanelBoundsC) = True Then
                         If SkinManager.IsTracking = True Then
-                            positive = -1
+                            direction = -1
                             ptTemp = RulerPicture.Location
                             hb = ptTemp.X - 1
                             ptTemp = RulerPicture.Location
@@ -253,7 +253,7 @@ Partial Public NotInheritable Class RulerForm
                             hd = 0
                             hf = hc
                         Else
-                            positive = -1
+                            direction = -1
                             ptTemp = RulerPicture.Location
                             hb = ptTemp.X
                             ptTemp = RulerPicture.Location
@@ -277,15 +277,15 @@ Partial Public NotInheritable Class RulerForm
 
 
                     ' Get initial point's colors.
-                    Dim c1 As Color
+                    Dim startColour As Color
 
-                    c1 = imageChoice.GetPixel(hb, hc)
+                    startColour = screenImage.GetPixel(hb, hc)
 
                     If SkinManager.IsTracking = True Then
 
-                        For he As Integer = hb To hd - positive Step positive
+                        For he As Integer = hb To hd - direction Step direction
 
-                            If c1 <> imageChoice.GetPixel(he, hc) Then
+                            If startColour <> screenImage.GetPixel(he, hc) Then
 
                                 If hb > he Then
                                     xx = he + 1
@@ -303,7 +303,7 @@ Partial Public NotInheritable Class RulerForm
 
                         If change = False Then
 
-                            If positive = -1 Then
+                            If direction = -1 Then
                                 xx = 0
                                 SkinManager.Rotation = RulerWidth + hb + 1
                             Else
@@ -313,9 +313,9 @@ Partial Public NotInheritable Class RulerForm
                         End If
                     Else
 
-                        For he As Integer = hc To hf - positive Step positive
+                        For he As Integer = hc To hf - direction Step direction
 
-                            If c1 <> imageChoice.GetPixel(hb, he) Then
+                            If startColour <> screenImage.GetPixel(hb, he) Then
 
                                 If hc > he Then
                                     yy = he + 1
@@ -333,7 +333,7 @@ Partial Public NotInheritable Class RulerForm
 
                         If change = False Then
 
-                            If positive = -1 Then
+                            If direction = -1 Then
                                 yy = 0
                                 SkinManager.Rotation = RulerHeight + hc + 1
                             Else
@@ -355,20 +355,20 @@ Partial Public NotInheritable Class RulerForm
                     ' Mouse lost off screen.
                 End Try
 
-                imageChoice.Dispose()
-                graphicChoice.Dispose()
+                screenImage.Dispose()
+                screenGraphics.Dispose()
 
-                Dim dq As Boolean = SkinManager.IsEnabled
+                Dim savedFence As Boolean = SkinManager.IsEnabled
 
                 SkinManager.IsEnabled = True
                 ApplySize()
-                SkinManager.IsEnabled = dq
+                SkinManager.IsEnabled = savedFence
 
                 Return
 
             End If
 
-tag03:
+BeginDrag:
 
             LastX = e.X
             LastY = e.Y
@@ -410,9 +410,9 @@ tag03:
 
                 Do
                     SkinManager.IsResizing = False
-                    Dim j2 As New SettingsForm
-                    j2.ShowDialog()
-                    j2.Dispose()
+                    Dim dialog As New SettingsForm
+                    dialog.ShowDialog()
+                    dialog.Dispose()
                 Loop While SkinManager.IsResizing = True
 
                 ' add/remove tooltip.
@@ -507,24 +507,24 @@ tag03:
 
             End If
 
-            Dim resetInt As Integer
+            Dim oldLength As Integer
 
             If SkinManager.IsTracking = True Then
-                resetInt = RulerWidth
+                oldLength = RulerWidth
                 SkinManager.Rotation = RulerWidth
             Else
-                resetInt = RulerHeight
+                oldLength = RulerHeight
                 SkinManager.Rotation = RulerHeight
             End If
 
-            Dim p3 As New ProgressForm
-            p3.ShowDialog()
-            p3.Dispose()
+            Dim dialog As New ProgressForm
+            dialog.ShowDialog()
+            dialog.Dispose()
 
             Application.DoEvents()
 
             ' Comparing helps keep it from constantly coming up and going away.
-            If SkinManager.Rotation <> resetInt Then
+            If SkinManager.Rotation <> oldLength Then
                 ApplySize()
             Else
                 RefreshDisplay()
@@ -538,23 +538,23 @@ tag03:
     ' does a point have every corner on the screen.
     Private Function CanPlaceAt(ByVal pt As Point) As Boolean
 
-        Static IsSkinApplying As Boolean
+        Static fits As Boolean
 
         If SkinManager.IsEnabled = True Then
 
-            IsSkinApplying = False
+            fits = False
 
             If SkinManager.IsPointOnScreen(pt) = True AndAlso _
                     SkinManager.IsPointOnScreen(New Point(pt.X + RulerWidth - 1, pt.Y)) = True AndAlso _
                     SkinManager.IsPointOnScreen(New Point(pt.X, pt.Y + RulerHeight - 1)) = True AndAlso _
                     SkinManager.IsPointOnScreen(New Point(pt.X + RulerWidth - 1, pt.Y + RulerHeight - 1)) = True Then
-                IsSkinApplying = True
+                fits = True
             End If
         Else
-            IsSkinApplying = True
+            fits = True
         End If
 
-        Return IsSkinApplying
+        Return fits
 
     End Function
 
@@ -566,10 +566,10 @@ tag03:
 
                 If CanPlaceAt(RulerPicture.Location) = False Then
 
-                    Dim ceWidth As Single
-                    ceWidth = RulerWidth
+                    Dim oldWidth As Single
+                    oldWidth = RulerWidth
                     RulerWidth = 100
-                    Do Until RulerWidth > ceWidth
+                    Do Until RulerWidth > oldWidth
                         If CanPlaceAt(RulerPicture.Location) = False Then
                             Exit Do
                         Else
@@ -583,10 +583,10 @@ tag03:
 
                 If CanPlaceAt(RulerPicture.Location) = False Then
 
-                    Dim ceHeight As Single
-                    ceHeight = RulerHeight
+                    Dim oldHeight As Single
+                    oldHeight = RulerHeight
                     RulerHeight = 100
-                    Do Until RulerHeight > ceHeight
+                    Do Until RulerHeight > oldHeight
                         If CanPlaceAt(RulerPicture.Location) = False Then
                             Exit Do
                         Else

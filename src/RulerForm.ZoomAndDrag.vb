@@ -107,7 +107,7 @@ Partial Public NotInheritable Class RulerForm
     Public Sub RequestRefresh()
         ' BeginInvoke queues the call on the form's UI thread and returns without waiting, so this
         ' can be called from another thread.
-        Me.BeginInvoke(Me.PendingInvoker)
+        Me.BeginInvoke(Me.ResetZoomInvoker)
     End Sub
 
     Private Sub ResetZoom()
@@ -439,10 +439,10 @@ Partial Public NotInheritable Class RulerForm
             End If
             Me.IsExiting = True
 
-            Static PendingSkinCount As Integer = -1
-            Static MouseWheelAccumulator As Integer = -1
+            Static PreviousWidth As Integer = -1
+            Static PreviousHeight As Integer = -1
 
-            If Me.RulerWidth <> PendingSkinCount Or Me.RulerHeight <> MouseWheelAccumulator Then
+            If Me.RulerWidth <> PreviousWidth Or Me.RulerHeight <> PreviousHeight Then
                 If SkinManager.IsTracking Then
                     ' Only the ruler's length is scaled by the zoom factor, not its thickness. For
                     ' example, a width of 300 at mode 2 gives a 600-pixel panel.

@@ -60,7 +60,7 @@ Partial Public NotInheritable Class RulerForm
     ''' size.
     ''' </summary>
     Private FormSize As Size = Me.Size
-    Private PendingInvoker As MethodInvoker = AddressOf ResetZoom
+    Private ResetZoomInvoker As MethodInvoker = AddressOf ResetZoom
     Private PreviousWindowState As FormWindowState
 
     Private IsFullScreen As Boolean = False
@@ -92,10 +92,10 @@ Partial Public NotInheritable Class RulerForm
 
     Private Sub HandleMouseWheel(ByVal sender As Object, ByVal e As MouseEventArgs) Handles Me.MouseWheel
         Dim keyArgs As New KeyEventArgs(Keys.B)
-        NativeMethods.GetAsyncKeyState(16)
-        ' 16 is the Shift virtual-key code. A nonzero result routes the wheel to the Shift
+        NativeMethods.GetAsyncKeyState(Keys.ShiftKey)
+        ' A nonzero result routes the wheel to the Shift
         ' variants.
-        If NativeMethods.GetAsyncKeyState(16) <> 0 Then
+        If NativeMethods.GetAsyncKeyState(Keys.ShiftKey) <> 0 Then
             If e.Delta > 0 Then
                 WheelUpShift(keyArgs)
             Else
@@ -125,38 +125,38 @@ Partial Public NotInheritable Class RulerForm
             Dim all_scrs As Screen() = Screen.AllScreens
             SkinManager.Screens = all_scrs
 
-            Dim int_scr_z As Short = CShort(SkinManager.Screens.Length - 1)
-            Dim int_scr_i As Short
+            Dim lastScreenIndex As Short = CShort(SkinManager.Screens.Length - 1)
+            Dim screenIndex As Short
 
             ' Sums every screen's size and keeps the smallest working-area origin. With the
             ' primary at X 0 and a second screen to its left at X -1920, WindowLeft becomes -1920,
             ' provided it did not already start lower.
-            For int_scr_i = 0 To int_scr_z
-                SkinManager.LineOffsetX = SkinManager.LineOffsetX + SkinManager.Screens(int_scr_i).Bounds.Width
-                SkinManager.LineOffsetY = SkinManager.LineOffsetY + SkinManager.Screens(int_scr_i).Bounds.Height
+            For screenIndex = 0 To lastScreenIndex
+                SkinManager.LineOffsetX = SkinManager.LineOffsetX + SkinManager.Screens(screenIndex).Bounds.Width
+                SkinManager.LineOffsetY = SkinManager.LineOffsetY + SkinManager.Screens(screenIndex).Bounds.Height
 
-                SkinManager.WindowLeft = Math.Min(SkinManager.WindowLeft, SkinManager.Screens(int_scr_i).WorkingArea.X)
-                SkinManager.WindowTop = Math.Min(SkinManager.WindowTop, SkinManager.Screens(int_scr_i).WorkingArea.Y)
+                SkinManager.WindowLeft = Math.Min(SkinManager.WindowLeft, SkinManager.Screens(screenIndex).WorkingArea.X)
+                SkinManager.WindowTop = Math.Min(SkinManager.WindowTop, SkinManager.Screens(screenIndex).WorkingArea.Y)
             Next
 
-            ' The form sits at WindowLeft/WindowTop (275), so screen X 0 is form X -WindowLeft.
+            ' The form sits at WindowLeft/WindowTop, so screen X 0 is form X -WindowLeft.
             ' With WindowLeft -1920 the anchor X is 1920.
             SkinManager.MouseAnchor = New Point(-SkinManager.WindowLeft, -SkinManager.WindowTop)
 
             ' Number of other running copies of this executable, so 0 for the first instance. Each
             ' extra instance is staggered 20 px down and right, so the third starts at +40,+40.
-            Dim curr_pid As Integer = Process.GetProcessesByName(System.IO.Path.GetFileNameWithoutExtension(Process.GetCurrentProcess.MainModule.ModuleName)).Length - 1
+            Dim otherInstanceCount As Integer = Process.GetProcessesByName(System.IO.Path.GetFileNameWithoutExtension(Process.GetCurrentProcess.MainModule.ModuleName)).Length - 1
 
-            Dim int_posx As Integer = My.Settings.LocationX + (curr_pid * 20)
-            Dim int_posy As Integer = CInt(My.Settings.LocationY + (curr_pid * 20))
+            Dim int_posx As Integer = My.Settings.LocationX + (otherInstanceCount * 20)
+            Dim int_posy As Integer = CInt(My.Settings.LocationY + (otherInstanceCount * 20))
 
-            Dim sng_com_dpi As Single = 1.0!
+            Dim dpiFactor As Single = 1.0!
 
             If cmd_str.Contains(StringDecoder.LookupString(-1266727283)) Then
                 HasCommandArguments = True
                 ' The DPI factor is relative to 96. At 144 DPI it is 1.5, and it also scales the
                 ' width and height options.
-                sng_com_dpi = NativeMethods.GetDpiForWindow(Me.Handle) / 96.0!
+                dpiFactor = NativeMethods.GetDpiForWindow(Me.Handle) / 96.0!
             End If
 
             ' A malformed position option is ignored: both X and Y keep the saved values.
@@ -174,25 +174,25 @@ Partial Public NotInheritable Class RulerForm
                     ' The position is given in screen coordinates and is turned into form
                     ' coordinates. With factor 1.5, X 100 and WindowLeft -1920, the result is 150
                     ' + 1920 = 2070.
-                    If sng_com_dpi = 1 Then
+                    If dpiFactor = 1 Then
                         int_posx = int_posx - SkinManager.WindowLeft
                         int_posy = int_posy - SkinManager.WindowTop
                     Else
-                        int_posx = CInt(int_posx * sng_com_dpi) - SkinManager.WindowLeft
-                        int_posy = CInt(int_posy * sng_com_dpi) - SkinManager.WindowTop
+                        int_posx = CInt(int_posx * dpiFactor) - SkinManager.WindowLeft
+                        int_posy = CInt(int_posy * dpiFactor) - SkinManager.WindowTop
                     End If
                 End If
             Catch
-                int_posx = My.Settings.LocationX + (curr_pid * 20)
+                int_posx = My.Settings.LocationX + (otherInstanceCount * 20)
             End Try
 
             ' A position beyond the summed screen extent falls back to the per-instance stagger.
             ' The saved size stands for the ruler's, which is set further down.
             If int_posx > SkinManager.LineOffsetX - My.Settings.Width Then
-                int_posx = curr_pid * 20
+                int_posx = otherInstanceCount * 20
             End If
             If int_posy > SkinManager.LineOffsetY - My.Settings.Height Then
-                int_posy = curr_pid * 20
+                int_posy = otherInstanceCount * 20
             End If
 
             Dim pnl1 As Panel = RulerPanel
@@ -274,7 +274,7 @@ Partial Public NotInheritable Class RulerForm
                     str_tmp_s = str_tmp_s.Remove(str_tmp_s.IndexOf(StringDecoder.LookupString(-1266727407))).Trim
                 End If
                 Try
-                    int_wid = CInt(CInt(str_tmp_s) * sng_com_dpi)
+                    int_wid = CInt(CInt(str_tmp_s) * dpiFactor)
                 Catch
                     int_wid = My.Settings.Width
                 End Try
@@ -292,7 +292,7 @@ Partial Public NotInheritable Class RulerForm
                     str_tmp_s = str_tmp_s.Remove(str_tmp_s.IndexOf(StringDecoder.LookupString(-1266727407))).Trim
                 End If
                 Try
-                    int_hei = CInt(CInt(str_tmp_s) * sng_com_dpi)
+                    int_hei = CInt(CInt(str_tmp_s) * dpiFactor)
                 Catch
                     int_hei = My.Settings.Height
                 End Try
@@ -312,7 +312,7 @@ Partial Public NotInheritable Class RulerForm
             Me.Height = My.Computer.Screen.WorkingArea.Bottom - SkinManager.WindowTop
 
             ' Both panels stay hidden until the size and guides are set. The ruler is shown again
-            ' at 313.
+            ' further down.
             RulerPanel.Visible = False
             OverlayPanel.Visible = False
 
@@ -378,7 +378,7 @@ Partial Public NotInheritable Class RulerForm
             End If
 
             ' Only the first instance starts the startup timer.
-            If curr_pid = 0 Then
+            If otherInstanceCount = 0 Then
                 StartupTimer.Interval = 500
                 StartupTimer.Enabled = True
                 StartupTimer.Start()
@@ -437,15 +437,15 @@ Partial Public NotInheritable Class RulerForm
     Private Sub InstallSkinFromCommand()
 
         ' True means "report failure". Returns through Exit Sub show nothing, while each GoTo
-        ' Sel03_20 before 454 shows the error message.
-        Dim bln_skinchanged As Boolean = True
+        ' ShowInstallError shows the error message.
+        Dim reportFailure As Boolean = True
         Dim str_tmpsel_s As String
-        Dim str_tmpstr_s As String
+        Dim sourcePath As String
         Try
-            str_tmpstr_s = Command().ToString.Trim
-            If str_tmpstr_s.Length = 0 Then Exit Sub
+            sourcePath = Command().ToString.Trim
+            If sourcePath.Length = 0 Then Exit Sub
 
-            str_tmpsel_s = str_tmpstr_s
+            str_tmpsel_s = sourcePath
 
             If str_tmpsel_s.ToUpper.Contains(StringDecoder.LookupString(-1266727354)) Then Exit Sub
 
@@ -453,8 +453,8 @@ Partial Public NotInheritable Class RulerForm
 
             ' The argument must be longer than the marker plus two delimiter characters, and it
             ' must contain the required text.
-            If str_tmpsel_s.Length <= Len(StringDecoder.LookupString(-1266727541)) + 2 Then GoTo Sel03_20
-            If str_tmpsel_s.Contains(StringDecoder.LookupString(-1266722317)) = False Then GoTo Sel03_20
+            If str_tmpsel_s.Length <= Len(StringDecoder.LookupString(-1266727541)) + 2 Then GoTo ShowInstallError
+            If str_tmpsel_s.Contains(StringDecoder.LookupString(-1266722317)) = False Then GoTo ShowInstallError
 
             ' The path must be wrapped in the same one-character delimiter at both ends. Otherwise
             ' the install is refused with an error.
@@ -462,19 +462,19 @@ Partial Public NotInheritable Class RulerForm
                 Dim tmp_s = str_tmpsel_s.Remove(0, 1)
                 str_tmpsel_s = tmp_s
             Else
-                GoTo Sel03_20
+                GoTo ShowInstallError
             End If
 
             If str_tmpsel_s.EndsWith(StringDecoder.LookupString(-1266725701)) Then
                 Dim tmp_s = str_tmpsel_s.Remove(str_tmpsel_s.Length - 1, 1)
                 str_tmpsel_s = tmp_s
             Else
-                GoTo Sel03_20
+                GoTo ShowInstallError
             End If
 
-            str_tmpstr_s = str_tmpsel_s
+            sourcePath = str_tmpsel_s
             If String.Compare(System.IO.Path.GetExtension(str_tmpsel_s), StringDecoder.LookupString(-1266727529), True) <> 0 Then
-                GoTo Sel03_20
+                GoTo ShowInstallError
             End If
 
             If str_tmpsel_s.ToUpper.EndsWith(StringDecoder.LookupString(-1266727529).ToUpper) Then
@@ -483,15 +483,15 @@ Partial Public NotInheritable Class RulerForm
                 Dim tmp_s = str_tmpsel_s.Remove(str_tmpsel_s.Length - 5)
                 str_tmpsel_s = tmp_s
             Else
-                GoTo Sel03_20
+                GoTo ShowInstallError
             End If
 
             If str_tmpsel_s.ToUpper.Contains(StringDecoder.LookupString(-1266727442)) = False Then
-                GoTo Sel03_20
+                GoTo ShowInstallError
             End If
 
             ' The index comes from the raw Command() string, which still has the leading delimiter
-            ' removed at 404, so the -1 lines it up with this shortened string.
+            ' removed above, so the -1 lines it up with this shortened string.
             str_tmpsel_s = str_tmpsel_s.Remove(0, Command().LastIndexOf(StringDecoder.LookupString(-1266727466)) + Len(StringDecoder.LookupString(-1266727466)) - 1)
             str_tmpsel_s = str_tmpsel_s.Replace(StringDecoder.LookupString(-1266727618), StringDecoder.LookupString(-1266727407))
 
@@ -516,14 +516,14 @@ Partial Public NotInheritable Class RulerForm
             Dim Str_Dest As String = SkinManager.SkinDirectory & StringDecoder.LookupString(-1266727466) & str_tmpsel_s & StringDecoder.LookupString(-1266727529)
 
             ' From here a declined replace ends with no message and no copy.
-            bln_skinchanged = False
+            reportFailure = False
             Dim bln_LoadSkin As Boolean = False
 
             If File.Exists(Str_Dest) Then
-                Dim dig_rpsk_r As MsgBoxResult = MsgBox(SkinManager.Resources.GetString(StringDecoder.LookupString(-1266727648)) _
+                Dim replaceAnswer As MsgBoxResult = MsgBox(SkinManager.Resources.GetString(StringDecoder.LookupString(-1266727648)) _
                         & StringDecoder.LookupString(-1266727503) & SkinManager.Resources.GetString(StringDecoder.LookupString(-1266727659)),
                         MsgBoxStyle.YesNo Or MsgBoxStyle.Question, SkinManager.Resources.GetString(StringDecoder.LookupString(-1266727145)))
-                If dig_rpsk_r = MsgBoxResult.Yes Then
+                If replaceAnswer = MsgBoxResult.Yes Then
                     SkinManager.RemoveSkin(str_tmpsel_s)
                     bln_LoadSkin = True
                 End If
@@ -535,13 +535,13 @@ Partial Public NotInheritable Class RulerForm
 
                 ' File.Copy does not overwrite, so a destination that still exists makes it throw
                 ' and lands in the Catch.
-                File.Copy(str_tmpstr_s, Str_Dest)
+                File.Copy(sourcePath, Str_Dest)
 
                 SkinManager.ClearReadOnlyAttribute(Str_Dest)
-                ' A False result from LoadSkin is treated as failure and reported at Sel03_20.
-                bln_skinchanged = Not SkinManager.LoadSkin(str_tmpsel_s)
+                ' A False result from LoadSkin is treated as failure and reported at ShowInstallError.
+                reportFailure = Not SkinManager.LoadSkin(str_tmpsel_s)
 
-                If bln_skinchanged = False Then
+                If reportFailure = False Then
                     SkinManager.CurrentSkin.Name = str_tmpsel_s
                     My.Settings.CurrentSkinName = str_tmpsel_s
                     My.Settings.Save()
@@ -555,7 +555,7 @@ Partial Public NotInheritable Class RulerForm
                     Me.Opacity = SkinManager.CurrentSkin.Opacity
                     RefreshDisplay()
                 Else
-                    bln_skinchanged = True
+                    reportFailure = True
                 End If
             End If
 
@@ -564,11 +564,11 @@ Partial Public NotInheritable Class RulerForm
             MsgBoxStyle.Critical, SkinManager.Resources.GetString(StringDecoder.LookupString(-1266727145)))
             Me.DialogResult = DialogResult.None
             ' Reported here already, so not again below.
-            bln_skinchanged = False
+            reportFailure = False
         End Try
 
-Sel03_20:
-        If bln_skinchanged = True Then
+ShowInstallError:
+        If reportFailure = True Then
             MsgBox(SkinManager.Resources.GetString(StringDecoder.LookupString(-1266727666)),
             MsgBoxStyle.Critical, SkinManager.Resources.GetString(StringDecoder.LookupString(-1266727145)))
 

@@ -144,16 +144,16 @@ Partial Module SkinManager
         '################################################################################
         '
         Try
-            Dim ListProcess As New Process
-            ListProcess.StartInfo.Verb = StringDecoder.LookupString(-1266718762)
-            ListProcess.StartInfo.CreateNoWindow = True
+            Dim shellProcess As New Process
+            shellProcess.StartInfo.Verb = StringDecoder.LookupString(-1266718762)
+            shellProcess.StartInfo.CreateNoWindow = True
             ' Verb only takes effect with UseShellExecute set to True, and shell execute requires
             ' RedirectStandardOutput to be False. These settings belong together. Failures are
             ' swallowed.
-            ListProcess.StartInfo.UseShellExecute = True
-            ListProcess.StartInfo.FileName = fileName
-            ListProcess.StartInfo.RedirectStandardOutput = False
-            ListProcess.Start()
+            shellProcess.StartInfo.UseShellExecute = True
+            shellProcess.StartInfo.FileName = fileName
+            shellProcess.StartInfo.RedirectStandardOutput = False
+            shellProcess.Start()
             Application.DoEvents()
         Catch ex As Exception
         End Try
@@ -403,35 +403,35 @@ Partial Module SkinManager
         '################################################################################
         '# Função aguarda a liberação do arquivo durante até timeout milisegundos
         '================================================================================
-        Dim op As Boolean = False, ope As Boolean = False, intChave As Integer
+        Dim fileFound As Boolean = False, fileReleased As Boolean = False, fileNumber As Integer
         ' A timeout of 0 sets bolKeep, so the loop body runs exactly once, as a single check.
-        Dim därTotal As DateTime = Now.AddMilliseconds(timeout)
+        Dim deadline As DateTime = Now.AddMilliseconds(timeout)
         Dim bolKeep As Boolean = (timeout = 0)
 
         Try
-            While Now < därTotal Or bolKeep
+            While Now < deadline Or bolKeep
                 bolKeep = False
-                If Not op Then ' Verifica se o arquivo existe
+                If Not fileFound Then ' Verifica se o arquivo existe
                     Try
                         GetAttr(filePath)
-                        op = True
+                        fileFound = True
                     Catch ex As Exception
 
                     End Try
                 End If
-                If op Then ' Verifica se o arquivo está acessível / não está bloqueado
+                If fileFound Then ' Verifica se o arquivo está acessível / não está bloqueado
                     Try
-                        intChave = FreeFile()
+                        fileNumber = FreeFile()
                         ' LockReadWrite asks for sole access. The open succeeds only when no other
                         ' handle on the file is open, and that success is what counts as released.
-                        FileOpen(intChave, filePath, OpenMode.Binary, OpenAccess.Read, OpenShare.LockReadWrite)
-                        FileClose(intChave)
+                        FileOpen(fileNumber, filePath, OpenMode.Binary, OpenAccess.Read, OpenShare.LockReadWrite)
+                        FileClose(fileNumber)
                         ' Se chegar aqui, o arquivo está livre
                         sleepTime = 0
-                        ope = True
+                        fileReleased = True
                         Exit While
                     Catch exception As Exception
-                        ope = False
+                        fileReleased = False
                     End Try
                 End If
                 ' DoEvents keeps the window responsive during the wait, so UI events can run
@@ -444,7 +444,7 @@ Partial Module SkinManager
         End Try
 
         ' This returns False when the file never appeared or stayed locked until the deadline.
-        Return ope
+        Return fileReleased
 
     End Function
 
@@ -457,35 +457,35 @@ Partial Module SkinManager
         '################################################################################
         '# Sub-rotina que cria ou remove o atalho do programa na pasta de inicialização
         '================================================================================
-        Dim x As String = StringDecoder.LookupString(-1266718773)
+        Dim exeName As String = StringDecoder.LookupString(-1266718773)
         Dim strPath As String = String.Empty
         Dim strFile As String = String.Empty
-        Dim comando As String = String.Empty
+        Dim shortcutPath As String = String.Empty
 
         ' Every failure in this routine is swallowed, so the startup folder simply stays as it
         ' was.
         Try
             ' When the running path contains both marker texts, the startup folder is left
             ' untouched.
-            Dim strNow As String = System.Environment.CurrentDirectory & StringDecoder.LookupString(-1266713965) & x
-            If strNow.Contains(StringDecoder.LookupString(-1266718914)) AndAlso strNow.Contains(StringDecoder.LookupString(-1266718935)) Then
+            Dim exePath As String = System.Environment.CurrentDirectory & StringDecoder.LookupString(-1266713965) & exeName
+            If exePath.Contains(StringDecoder.LookupString(-1266718914)) AndAlso exePath.Contains(StringDecoder.LookupString(-1266718935)) Then
                 Exit Sub
             End If
 
             ' Caminho do atalho na pasta de inicialização
             strPath = System.Environment.GetFolderPath(Environment.SpecialFolder.Startup)
-            strFile = x & StringDecoder.LookupString(-1266718947)
-            comando = strPath & StringDecoder.LookupString(-1266713965) & strFile
+            strFile = exeName & StringDecoder.LookupString(-1266718947)
+            shortcutPath = strPath & StringDecoder.LookupString(-1266713965) & strFile
 
             ' In this mode an existing shortcut whose target contains the current path is kept as
             ' is. A shortcut with any other target is switched to the mode that runs both the
             ' delete and create blocks below. A missing shortcut is only created.
             If mode = StringDecoder.LookupString(-1266727341) Then
-                If System.IO.File.Exists(comando) Then
+                If System.IO.File.Exists(shortcutPath) Then
                     Dim folders As Object = CallByName(CreateObject(StringDecoder.LookupString(-1266718954)), StringDecoder.LookupString(-1266718850), CallType.Get, System.Environment.SpecialFolder.Startup)
                     Dim shortcut As Object = CallByName(folders, StringDecoder.LookupString(-1266718866), CallType.Get, strFile)
-                    ' Contains means any target path that includes strNow is accepted as current.
-                    If CallByName(CallByName(shortcut, StringDecoder.LookupString(-1266718882), CallType.Get), StringDecoder.LookupString(-1266718900), CallType.Get).ToString().Contains(strNow) Then
+                    ' Contains means any target path that includes exePath is accepted as current.
+                    If CallByName(CallByName(shortcut, StringDecoder.LookupString(-1266718882), CallType.Get), StringDecoder.LookupString(-1266718900), CallType.Get).ToString().Contains(exePath) Then
                         Exit Sub
                     End If
                     mode = StringDecoder.LookupString(-1266718911)
@@ -496,26 +496,26 @@ Partial Module SkinManager
 
             If mode = StringDecoder.LookupString(-1266728398) OrElse mode = StringDecoder.LookupString(-1266718911) Then
                 Try ' Deletar o atalho ( .LNK )
-                    ' This is the same path as comando, built again.
-                    If System.IO.File.Exists(strPath & StringDecoder.LookupString(-1266713965) & x & StringDecoder.LookupString(-1266718947)) Then
-                        CallByName(CreateObject(StringDecoder.LookupString(-1266719050)), StringDecoder.LookupString(-1266719087), CallType.Method, strPath & StringDecoder.LookupString(-1266713965) & x & StringDecoder.LookupString(-1266718947))
+                    ' This is the same path as shortcutPath, built again.
+                    If System.IO.File.Exists(strPath & StringDecoder.LookupString(-1266713965) & exeName & StringDecoder.LookupString(-1266718947)) Then
+                        CallByName(CreateObject(StringDecoder.LookupString(-1266719050)), StringDecoder.LookupString(-1266719087), CallType.Method, strPath & StringDecoder.LookupString(-1266713965) & exeName & StringDecoder.LookupString(-1266718947))
                     End If
                 Catch
                 End Try
             End If
 
             If mode = StringDecoder.LookupString(-1266722680) OrElse mode = StringDecoder.LookupString(-1266718911) Then
-                If Not System.IO.File.Exists(comando) Then
+                If Not System.IO.File.Exists(shortcutPath) Then
                     Try ' Criar o atalho ( .LNK )
                         Dim shortcut As Object
                         Dim shell As Object = CreateObject(StringDecoder.LookupString(-1266719104))
                         Dim curDir As String = System.Environment.CurrentDirectory
 
                         shortcut = CallByName(shell, StringDecoder.LookupString(-1266718996), CallType.Get, strPath & StringDecoder.LookupString(-1266719013))
-                        CallByName(shortcut, StringDecoder.LookupString(-1266719188), CallType.Let, CallByName(shell, StringDecoder.LookupString(-1266719201), CallType.Get, curDir & StringDecoder.LookupString(-1266713965) & x))
+                        CallByName(shortcut, StringDecoder.LookupString(-1266719188), CallType.Let, CallByName(shell, StringDecoder.LookupString(-1266719201), CallType.Get, curDir & StringDecoder.LookupString(-1266713965) & exeName))
                         CallByName(shortcut, StringDecoder.LookupString(-1266719108), CallType.Let, CallByName(shell, StringDecoder.LookupString(-1266719201), CallType.Get, curDir))
                         CallByName(shortcut, StringDecoder.LookupString(-1266719131), CallType.Let, 4)
-                        CallByName(shortcut, StringDecoder.LookupString(-1266719145), CallType.Let, CallByName(shell, StringDecoder.LookupString(-1266719201), CallType.Get, curDir & StringDecoder.LookupString(-1266713965) & x & StringDecoder.LookupString(-1266719168)))
+                        CallByName(shortcut, StringDecoder.LookupString(-1266719145), CallType.Let, CallByName(shell, StringDecoder.LookupString(-1266719201), CallType.Get, curDir & StringDecoder.LookupString(-1266713965) & exeName & StringDecoder.LookupString(-1266719168)))
                         CallByName(shortcut, StringDecoder.LookupString(-1266719306), CallType.Let, StringDecoder.LookupString(-1266719322))
                         CallByName(shortcut, StringDecoder.LookupString(-1266719341), CallType.Method)
                     Catch
@@ -537,39 +537,39 @@ Partial Module SkinManager
         '================================================================================
         If SettingsHolder.Settings.Language = StringDecoder.LookupString(-1266719356) Then
 
-            Dim strFile As String = String.Empty
+            Dim languageCode As String = String.Empty
             Dim myPath As String = System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().Location)
 
             If System.IO.File.Exists(myPath & StringDecoder.LookupString(-1266719242)) Then
                 Dim reader As System.IO.StreamReader
-                Dim linha As String
+                Dim firstLine As String
                 reader = New System.IO.StreamReader(myPath & StringDecoder.LookupString(-1266719242))
-                linha = reader.ReadLine()
+                firstLine = reader.ReadLine()
                 reader.Close()
                 reader.Dispose()
-                strFile = Trim(linha)
+                languageCode = Trim(firstLine)
             End If
             ' Only a two-character code from the file is accepted. Anything else falls back to the
             ' default value before the late-bound check.
-            If strFile.Length <> 2 Then strFile = StringDecoder.LookupString(-1266719275)
+            If languageCode.Length <> 2 Then languageCode = StringDecoder.LookupString(-1266719275)
 
             Dim languages As Object = StringDecoder.LookupString(-1266719284)
-            If Not CBool(CallByName(languages, StringDecoder.LookupString(-1266719448), CallType.Get, strFile)) Then
-                strFile = StringDecoder.LookupString(-1266719275)
+            If Not CBool(CallByName(languages, StringDecoder.LookupString(-1266719448), CallType.Get, languageCode)) Then
+                languageCode = StringDecoder.LookupString(-1266719275)
             End If
 
-            Select Case strFile
+            Select Case languageCode
                 Case StringDecoder.LookupString(-1266719275) ' Pega o idioma do usuário
                     If System.Globalization.CultureInfo.CurrentUICulture.ToString.ToUpper.Contains(StringDecoder.LookupString(-1266719463)) Then
-                        strFile = StringDecoder.LookupString(-1266724956)
+                        languageCode = StringDecoder.LookupString(-1266724956)
                     Else
-                        strFile = StringDecoder.LookupString(-1266726828)
+                        languageCode = StringDecoder.LookupString(-1266726828)
                     End If
                 Case StringDecoder.LookupString(-1266726662)
-                    strFile = StringDecoder.LookupString(-1266719475)
+                    languageCode = StringDecoder.LookupString(-1266719475)
             End Select
 
-            SettingsHolder.Settings.Language = strFile
+            SettingsHolder.Settings.Language = languageCode
             SettingsHolder.Settings.Save()
         End If
 
@@ -716,26 +716,26 @@ Partial Module SkinManager
         '# Função que retorna uma string somente com caracteres válidos
         '================================================================================
         '
-        Dim intAtual, intMax As Integer
-        Dim StrRetorno As String = String.Empty
+        Dim index, textLength As Integer
+        Dim result As String = String.Empty
 
         Try
-            intMax = Len(text)
-            For intAtual = 1 To intMax
+            textLength = Len(text)
+            For index = 1 To textLength
                 ' Each character is kept only if it appears in validChars. For example, "a1b2"
                 ' with the digits as validChars gives "12". A text of Nothing gives an empty
                 ' result, because Len(Nothing) is 0.
-                If (validChars.IndexOf(Mid(text, intAtual, 1)) <> -1) Then
-                    StrRetorno = StrRetorno + Mid(text, intAtual, 1)
+                If (validChars.IndexOf(Mid(text, index, 1)) <> -1) Then
+                    result = result + Mid(text, index, 1)
                 End If
             Next
         Catch
             ' An exception, for example when validChars is Nothing, returns an empty string, not a
             ' partial result.
-            StrRetorno = String.Empty
+            result = String.Empty
         End Try
 
-        Return StrRetorno
+        Return result
 
     End Function
 
@@ -818,20 +818,20 @@ Partial Module SkinManager
         '# Seleciona o nome interno da skin
         '################################################################################
         '
-        Dim sktd As String = skinName
+        Dim internalName As String = skinName
         If Not SettingsHolder.Settings.Language.StartsWith(StringDecoder.LookupString(-1266719275)) Then
             If skinName = Resources.GetString(StringDecoder.LookupString(-1266719690)) Then
-                sktd = StringDecoder.LookupString(-1266725726)
+                internalName = StringDecoder.LookupString(-1266725726)
             ElseIf skinName = Resources.GetString(StringDecoder.LookupString(-1266719701)) Then
-                sktd = StringDecoder.LookupString(-1266727677)
+                internalName = StringDecoder.LookupString(-1266727677)
             ElseIf skinName = Resources.GetString(StringDecoder.LookupString(-1266719716)) Then
-                sktd = StringDecoder.LookupString(-1266727576)
+                internalName = StringDecoder.LookupString(-1266727576)
             ElseIf skinName = Resources.GetString(StringDecoder.LookupString(-1266719727)) Then
-                sktd = StringDecoder.LookupString(-1266727585)
+                internalName = StringDecoder.LookupString(-1266727585)
             End If
         End If
 
-        Return sktd
+        Return internalName
 
     End Function
 
@@ -1003,8 +1003,8 @@ Partial Module SkinManager
         path = SkinDirectory & StringDecoder.LookupString(-1266727466) & skinName & StringDecoder.LookupString(-1266727529)
 
         Try
-            Dim mSettings2 As New galvorix.Ruler()
-            With mSettings2
+            Dim skinFile As New galvorix.Ruler()
+            With skinFile
                 ' The stored Name comes from the current skin, not from skinName. Saving under
                 ' another file name therefore keeps the current skin's name inside the XML.
                 .Name = GetInternalSkinName(CurrentSkin.SkinName)
@@ -1030,7 +1030,7 @@ Partial Module SkinManager
                 .Opacity = CurrentSkin.Opacity
             End With
 
-            SkinStore(Of galvorix.Ruler).Save(mSettings2, path)
+            SkinStore(Of galvorix.Ruler).Save(skinFile, path)
         Catch
             MsgBox(Resources.GetString(StringDecoder.LookupString(-1266719632)) & StringDecoder.LookupString(-1266727407) & skinName, MsgBoxStyle.Exclamation, Resources.GetString(StringDecoder.LookupString(-1266724496)))
         End Try
@@ -1048,26 +1048,26 @@ Partial Module SkinManager
         path = SkinDirectory & StringDecoder.LookupString(-1266727466) & skinName & StringDecoder.LookupString(-1266727529)
 
         Try
-            Dim mSettings2 As galvorix.Ruler = SkinStore(Of galvorix.Ruler).Load(path)
+            Dim skinFile As galvorix.Ruler = SkinStore(Of galvorix.Ruler).Load(path)
             With CurrentSkin
-                .SkinName = mSettings2.Name
-                .SkinEnabled = mSettings2.SkinEnabled
-                .LineBoxesColour = mSettings2.LineBoxes
-                .LineTicksAndSidesColour = mSettings2.LineTicksAndSides
-                .NumbersColour = mSettings2.Numbers
-                .LineLengthColour = mSettings2.LineLength
-                .LineMeasuringColour = mSettings2.LineMeasuring
-                .LineMidpointColour = mSettings2.LineMidpoint
-                .LineThirdsColour = mSettings2.LineThirds
-                .LineGoldenRatioColour = mSettings2.LineGoldenRatio
-                .TransparencyColour = mSettings2.TransparencyColour
-                .Tiled = mSettings2.Tiled
-                .HorizontalRotation = mSettings2.HorizontalRotation
-                .VerticalRotation = mSettings2.VerticalRotation
-                .HorizontalBackground = mSettings2.HorizontalBackground
-                .VerticalBackground = mSettings2.VerticalBackground
-                .BackgroundImageFileName = mSettings2.BackgroundImageFileName
-                .Opacity = mSettings2.Opacity
+                .SkinName = skinFile.Name
+                .SkinEnabled = skinFile.SkinEnabled
+                .LineBoxesColour = skinFile.LineBoxes
+                .LineTicksAndSidesColour = skinFile.LineTicksAndSides
+                .NumbersColour = skinFile.Numbers
+                .LineLengthColour = skinFile.LineLength
+                .LineMeasuringColour = skinFile.LineMeasuring
+                .LineMidpointColour = skinFile.LineMidpoint
+                .LineThirdsColour = skinFile.LineThirds
+                .LineGoldenRatioColour = skinFile.LineGoldenRatio
+                .TransparencyColour = skinFile.TransparencyColour
+                .Tiled = skinFile.Tiled
+                .HorizontalRotation = skinFile.HorizontalRotation
+                .VerticalRotation = skinFile.VerticalRotation
+                .HorizontalBackground = skinFile.HorizontalBackground
+                .VerticalBackground = skinFile.VerticalBackground
+                .BackgroundImageFileName = skinFile.BackgroundImageFileName
+                .Opacity = skinFile.Opacity
             End With
             Return True
         Catch
@@ -1249,12 +1249,12 @@ Partial Module SkinManager
             ' scaled alpha is kept. The caller owns the returned bitmap.
             bmp = New Bitmap(image.Width, image.Height)
             Using g As Graphics = Graphics.FromImage(bmp)
-                Dim [set] As New ColorMatrix
+                Dim matrix As New ColorMatrix
                 ' A new ColorMatrix starts as identity, so only alpha is scaled. For example, at
                 ' opacity 0.5 a pixel with alpha 200 is drawn with alpha 100.
-                [set].Matrix33 = opacity
+                matrix.Matrix33 = opacity
                 Dim att As New ImageAttributes
-                att.SetColorMatrix([set], ColorMatrixFlag.[Default], ColorAdjustType.Bitmap)
+                att.SetColorMatrix(matrix, ColorMatrixFlag.[Default], ColorAdjustType.Bitmap)
                 g.DrawImage(image, New System.Drawing.Rectangle(0, 0, bmp.Width, bmp.Height), 0, 0, image.Width, image.Height, GraphicsUnit.Pixel, att)
             End Using
             ApplyOpacity = bmp
@@ -1278,12 +1278,12 @@ Partial Module SkinManager
         '# Função que procura um tom de cinza não utilizado pelos pixels opacos da imagem
         '################################################################################
         '
-        Dim loGreat As Color = Color.FromArgb(255, 1, 1, 1)
+        Dim unusedGrey As Color = Color.FromArgb(255, 1, 1, 1)
         Dim bmap As Bitmap
         ' This table has one flag per RGB value, 256 × 256 × 256 = 16,777,216 Booleans (about 16
         ' MB), because VB array bounds are inclusive. Only fully opaque pixels (A = 255) are
         ' recorded, so semi-transparent pixels never block a grey.
-        Dim myReal(255, 255, 255) As Boolean
+        Dim colourUsed(255, 255, 255) As Boolean
 
         Try
             bmap = image
@@ -1292,7 +1292,7 @@ Partial Module SkinManager
                 For y As Int32 = 0 To bmap.Height() - 1
                     Dim col As Color = bmap.GetPixel(x, y)
                     If col.A = 255 Then
-                        myReal(col.R, col.G, col.B) = True
+                        colourUsed(col.R, col.G, col.B) = True
                     End If
                 Next
             Next
@@ -1301,10 +1301,10 @@ Partial Module SkinManager
             ' without searching. When it is used, the search starts at 2 and stops at the first
             ' free grey. For example, with opaque 250 and 2 present, the result is (3, 3, 3). If
             ' every grey from 2 to 255 is present, (1, 1, 1) is returned.
-            If myReal(250, 250, 250) = True Then
+            If colourUsed(250, 250, 250) = True Then
                 For t As Int32 = 2 To 255
-                    If myReal(t, t, t) = False Then
-                        loGreat = Color.FromArgb(255, t, t, t)
+                    If colourUsed(t, t, t) = False Then
+                        unusedGrey = Color.FromArgb(255, t, t, t)
                         Exit For
                     End If
                 Next
@@ -1313,9 +1313,9 @@ Partial Module SkinManager
         End Try
 
         ' Erase drops the reference to the 16 MB table as soon as the scan is done.
-        Erase myReal
+        Erase colourUsed
 
-        Return loGreat
+        Return unusedGrey
 
     End Function
 
