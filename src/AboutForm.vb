@@ -9,7 +9,7 @@ Partial Public NotInheritable Class AboutForm
     End Sub
 
     Private Sub AboutForm_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
-        SkinManager.IsPaused = (Me.DialogResult = System.Windows.Forms.DialogResult.Yes)
+        SkinManager.IsExitConfirmed = (Me.DialogResult = System.Windows.Forms.DialogResult.Yes)
     End Sub
 
 End Class

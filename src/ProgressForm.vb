@@ -6,11 +6,11 @@ Partial Public NotInheritable Class ProgressForm
 
     Private Sub ProgressForm_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Me.Location = SkinManager.Origin
-        NumericLength.Value = SkinManager.Rotation
+        NumericLength.Value = SkinManager.TargetLength
     End Sub
 
     Private Sub ButtonOK_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ButtonOK.Click
-        SkinManager.Rotation = NumericLength.Value
+        SkinManager.TargetLength = NumericLength.Value
     End Sub
 
 End Class

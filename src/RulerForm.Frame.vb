@@ -162,7 +162,7 @@ Partial Public NotInheritable Class RulerForm
                 ' only tracking, and 10 otherwise. RefreshGuides and RefreshDisplay run only when
                 ' the value was below that minimum, so later paints do not repeat them.
                 If SkinManager.IsTracking Then
-                    If SkinManager.IsCompact Then
+                    If SkinManager.IsAutoExpand Then
                         If ReadingGuideThickness < 50 Then
                             ' SkinIndex takes the cross-axis size: the height when tracking, the
                             ' width otherwise.
@@ -260,12 +260,12 @@ Partial Public NotInheritable Class RulerForm
                 End If
             End If
             If Not SkinManager.IsLoaded Then
-                ' IsFullScreen is True only during these two calls. If either call throws, the
+                ' IsInPaint is True only during these two calls. If either call throws, the
                 ' reset is skipped and the flag stays True.
-                IsFullScreen = True
+                IsInPaint = True
                 DrawTickMarks()
                 DrawGuideLines()
-                IsFullScreen = False
+                IsInPaint = False
             End If
         Catch ex As Exception
             ' Any failure while drawing is shown in a critical message box with the failing

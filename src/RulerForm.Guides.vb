@@ -41,12 +41,12 @@ Partial Public NotInheritable Class RulerForm
             End If
         End If
         ' Each overlay is switched on by its own form flag.
-        showCanvas = IsLoading
+        showCanvas = ShowCentreLine
         hideCanvas = Not showCanvas
-        showGolden = IsTracking
+        showGolden = ShowGoldenLine
         hideGolden = Not showGolden
-        showThirds = IsClosing
-        hideThirds = Not IsClosing
+        showThirds = ShowThirdLines
+        hideThirds = Not ShowThirdLines
 
         ' Nothing is drawn only when the marker is out of range and all three overlays are off.
         If Not inRange AndAlso hideCanvas AndAlso hideGolden AndAlso hideThirds Then Exit Sub

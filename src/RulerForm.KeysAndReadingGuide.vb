@@ -84,12 +84,12 @@ Partial Public NotInheritable Class RulerForm
     Private Sub SaveAndExit()
 
         'Save ruler state.
-        If IsReady = True Or IsStarted = True Then
+        If IsReady = True Or ExitRequested = True Then
 
             ' Both flags are cleared first, so this body runs only once per request, even if the
             ' exit is re-entered through DoEvents.
             IsReady = False
-            IsStarted = False
+            ExitRequested = False
 
             If ExitSignalCreated = False Then
                 If SettingsHolder.Settings.ConfirmOnExit Then
@@ -109,7 +109,7 @@ Partial Public NotInheritable Class RulerForm
                     dialog.Dispose()
 
                     'Cancel?
-                    If False = SkinManager.IsPaused Then
+                    If False = SkinManager.IsExitConfirmed Then
                         RefreshDisplay()
                         Exit Sub
                     End If
@@ -130,12 +130,12 @@ Partial Public NotInheritable Class RulerForm
             SettingsHolder.Settings.LocationY = RulerPanel.Location.Y
             SettingsHolder.Settings.Width = RulerPanel.Width
             SettingsHolder.Settings.Height = RulerPanel.Height
-            SettingsHolder.Settings.ShowHelpBalloonsOnRuler = SkinManager.IsVisible
-            SettingsHolder.Settings.FenceRulerOnScreen = SkinManager.IsEnabled
-            SettingsHolder.Settings.AutoExpand = SkinManager.IsCompact
+            SettingsHolder.Settings.ShowHelpBalloonsOnRuler = SkinManager.IsHelpShown
+            SettingsHolder.Settings.FenceRulerOnScreen = SkinManager.IsFencedOnScreen
+            SettingsHolder.Settings.AutoExpand = SkinManager.IsAutoExpand
 
-            SettingsHolder.Settings.Bump = SkinManager.HitTolerance
-            SettingsHolder.Settings.ShowLength = SkinManager.IsTopmost
+            SettingsHolder.Settings.Bump = SkinManager.BumpStep
+            SettingsHolder.Settings.ShowLength = SkinManager.IsLengthShown
             SettingsHolder.Settings.ShowReadingGuide = SkinManager.IsLoaded
 
             SettingsHolder.Settings.AdjustReadingGuideThickness = ReadingGuideThickness
@@ -207,8 +207,8 @@ Partial Public NotInheritable Class RulerForm
                     ' SaveGuidePositions overwrites the stored positions that
                     ' RestoreGuidePositions would bring back.
                     SaveGuidePositions()
-                    IsLoading = False
-                    SkinManager.IsTopmost = True
+                    ShowCentreLine = False
+                    SkinManager.IsLengthShown = True
                     RulerPanel.Location = SkinManager.MouseAnchor
                     SkinManager.IsLoaded = False
                     RefreshGuides()
@@ -222,7 +222,7 @@ Partial Public NotInheritable Class RulerForm
                     LeftGuideIndex = -1
                     SelectedGuide = -1
                     RightGuideIndex = -1
-                    IsLoading = False
+                    ShowCentreLine = False
 
                     LeftToRightHor = True
                     LeftToRightVer = True
@@ -237,7 +237,7 @@ Partial Public NotInheritable Class RulerForm
                     End If
 
                     'Close the ruler.
-                    IsStarted = True
+                    ExitRequested = True
                     SaveAndExit()
 
                 Case Keys.D3
@@ -281,7 +281,7 @@ Partial Public NotInheritable Class RulerForm
                     End If
 
                 Case Keys.X
-                    IsStarted = True
+                    ExitRequested = True
                     SaveAndExit()
 
                 Case Keys.Add, Keys.Oemplus
@@ -337,19 +337,19 @@ Partial Public NotInheritable Class RulerForm
                             SaveGuidePositions()
 
                         Case SkinManager.LocalizedText5
-                            IsTracking = Not IsTracking
+                            ShowGoldenLine = Not ShowGoldenLine
 
                         Case SkinManager.LocalizedText2
                             'Display human-readable length of the ruler
-                            SkinManager.IsTopmost = Not SkinManager.IsTopmost
+                            SkinManager.IsLengthShown = Not SkinManager.IsLengthShown
 
                             'Dark shades of color?
                         Case SkinManager.LocalizedText3
-                            IsLoading = Not IsLoading
+                            ShowCentreLine = Not ShowCentreLine
 
                             'Are tick marks to be thin lines?
                         Case SkinManager.LocalizedText4
-                            IsClosing = Not IsClosing
+                            ShowThirdLines = Not ShowThirdLines
 
                             'Zero at the sides or at the center?
                         Case SkinManager.LocalizedText6
@@ -571,9 +571,9 @@ Partial Public NotInheritable Class RulerForm
         SaveGuidePositions()
 
         'Darken zero.
-        IsPainting = IsLoading
-        ' IsPainting keeps the previous IsLoading value so that LeaveReadingGuide can put it back.
-        IsLoading = False
+        SavedShowCentreLine = ShowCentreLine
+        ' SavedShowCentreLine keeps the previous ShowCentreLine value so that LeaveReadingGuide can put it back.
+        ShowCentreLine = False
 
     End Sub
 
@@ -581,7 +581,7 @@ Partial Public NotInheritable Class RulerForm
     Private Sub LeaveReadingGuide()
         'Restore original shade of color
         RestoreGuidePositions()
-        IsLoading = IsPainting
+        ShowCentreLine = SavedShowCentreLine
 
     End Sub
 

@@ -503,16 +503,16 @@ Partial Public NotInheritable Class RulerForm
 
     Private Sub OnTick(ByVal sender As Object, ByVal e As System.EventArgs)
         IsDragging = False
-        If SkinManager.IsCompact Then
+        If SkinManager.IsAutoExpand Then
 
             Dim layoutChanged As Boolean = False
-            If Frame > 0 Then
-                ' DecreaseReadingGuideThickness runs Frame times, undoing each step of the growth.
-                For i As Integer = 1 To Frame
+            If GrowSteps > 0 Then
+                ' DecreaseReadingGuideThickness runs GrowSteps times, undoing each step of the growth.
+                For i As Integer = 1 To GrowSteps
                     DecreaseReadingGuideThickness()
                 Next
                 ' Return counter to zero
-                Frame = 0
+                GrowSteps = 0
                 layoutChanged = True
             End If
             ' 20 is the expanded value set while hovering a panel in ShowToolTip. Dropping back to
@@ -528,11 +528,11 @@ Partial Public NotInheritable Class RulerForm
                 RefreshDisplay()
                 RedrawCanvas()
             End If
-            ' Restores the topmost state saved when the hover began, in case the mouse left
+            ' Restores the length label state saved when the hover began, in case the mouse left
             ' without ShowToolTip seeing it.
-            If IsSkinPending Then
-                IsSkinPending = False
-                SkinManager.IsTopmost = IsDirtyRender
+            If IsLengthShownSaved Then
+                IsLengthShownSaved = False
+                SkinManager.IsLengthShown = SavedLengthShown
             End If
         End If
 
@@ -548,29 +548,29 @@ Partial Public NotInheritable Class RulerForm
 
         Try
 
-            If SkinManager.IsCompact Then
+            If SkinManager.IsAutoExpand Then
                 If ContainsPoint(e.Location, PanelBoundsM) OrElse ContainsPoint(e.Location, PanelBoundsN) Then
                     SkinManager.DpiSetting = 20
-                    ' IsSkinPending guards the saved topmost state. Only the first hover stores
-                    ' IsTopmost in IsDirtyRender. Later moves inside the panel must not overwrite
+                    ' IsLengthShownSaved guards the saved length label state. Only the first hover stores
+                    ' IsLengthShown in SavedLengthShown. Later moves inside the panel must not overwrite
                     ' it with the False set on the next line.
-                    If IsSkinPending Then
+                    If IsLengthShownSaved Then
                     Else
-                        IsSkinPending = True
-                        IsDirtyRender = SkinManager.IsTopmost
-                        SkinManager.IsTopmost = False
+                        IsLengthShownSaved = True
+                        SavedLengthShown = SkinManager.IsLengthShown
+                        SkinManager.IsLengthShown = False
                     End If
                 Else
-                    ' While Frame is non-zero the guide is still grown, so DpiSetting stays at 20.
+                    ' While GrowSteps is non-zero the guide is still grown, so DpiSetting stays at 20.
                     ' OnTick then shrinks the guide and resets the setting.
-                    If Frame = 0 Then
+                    If GrowSteps = 0 Then
                         SkinManager.DpiSetting = 10
                     End If
-                    ' Leaving the panels restores the topmost state saved on entry, and clears the
+                    ' Leaving the panels restores the length label state saved on entry, and clears the
                     ' flag so the next hover saves it again.
-                    If IsSkinPending Then
-                        IsSkinPending = False
-                        SkinManager.IsTopmost = IsDirtyRender
+                    If IsLengthShownSaved Then
+                        IsLengthShownSaved = False
+                        SkinManager.IsLengthShown = SavedLengthShown
                     End If
                 End If
             Else
@@ -587,22 +587,22 @@ Partial Public NotInheritable Class RulerForm
                     ' setting has just gone from 10 to 20 (mouse entered a panel). Any other value
                     ' means it has gone back to 10.
                     If ArrowStep = 10 Then
-                        If Frame = 0 Then
+                        If GrowSteps = 0 Then
                             ' Grows the reading guide up to a thickness of 30 and counts each step
-                            ' in Frame, so the same number of steps can be undone later. If Frame
+                            ' in GrowSteps, so the same number of steps can be undone later. If GrowSteps
                             ' is already non-zero, no further growth is added.
                             Do While ReadingGuideThickness < 30
                                 IncreaseReadingGuideThickness()
-                                Frame += 1
+                                GrowSteps += 1
                             Loop
                         End If
                     Else
-                        ' Like the loop in OnTick, this runs Frame times. Frame is then
+                        ' Like the loop in OnTick, this runs GrowSteps times. GrowSteps is then
                         ' zeroed, so a later hover starts counting from scratch.
-                        For i As Integer = 1 To Frame
+                        For i As Integer = 1 To GrowSteps
                             DecreaseReadingGuideThickness()
                         Next
-                        Frame = 0
+                        GrowSteps = 0
                     End If
                 End If
                 UpdateHandleRects()

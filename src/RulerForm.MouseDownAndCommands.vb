@@ -77,7 +77,7 @@ Partial Public NotInheritable Class RulerForm
 
             pt = e.Location
             If ContainsPoint(pt, PanelBoundsJ) = True Then
-                IsStarted = True
+                ExitRequested = True
                 SaveAndExit()
                 Return
             End If
@@ -289,9 +289,9 @@ Partial Public NotInheritable Class RulerForm
 
                                 If hb > he Then
                                     xx = he + 1
-                                    SkinManager.Rotation = RulerWidth + (hb - he)
+                                    SkinManager.TargetLength = RulerWidth + (hb - he)
                                 Else
-                                    SkinManager.Rotation = RulerWidth + (he - hb) + 1
+                                    SkinManager.TargetLength = RulerWidth + (he - hb) + 1
                                 End If
 
                                 change = True
@@ -305,9 +305,9 @@ Partial Public NotInheritable Class RulerForm
 
                             If direction = -1 Then
                                 xx = 0
-                                SkinManager.Rotation = RulerWidth + hb + 1
+                                SkinManager.TargetLength = RulerWidth + hb + 1
                             Else
-                                SkinManager.Rotation = RulerWidth + hd - hb + 1
+                                SkinManager.TargetLength = RulerWidth + hd - hb + 1
                             End If
 
                         End If
@@ -319,9 +319,9 @@ Partial Public NotInheritable Class RulerForm
 
                                 If hc > he Then
                                     yy = he + 1
-                                    SkinManager.Rotation = RulerHeight + (hc - he)
+                                    SkinManager.TargetLength = RulerHeight + (hc - he)
                                 Else
-                                    SkinManager.Rotation = RulerHeight + (he - hc) + 1
+                                    SkinManager.TargetLength = RulerHeight + (he - hc) + 1
                                 End If
 
                                 change = True
@@ -335,9 +335,9 @@ Partial Public NotInheritable Class RulerForm
 
                             If direction = -1 Then
                                 yy = 0
-                                SkinManager.Rotation = RulerHeight + hc + 1
+                                SkinManager.TargetLength = RulerHeight + hc + 1
                             Else
-                                SkinManager.Rotation = RulerHeight + hf - hc + 1
+                                SkinManager.TargetLength = RulerHeight + hf - hc + 1
                             End If
 
                         End If
@@ -349,7 +349,7 @@ Partial Public NotInheritable Class RulerForm
                     If SkinManager.IsPointOnScreen(_lastMousePoint) = True Then
                         RulerPicture.Location = _lastMousePoint
                     Else
-                        SkinManager.Rotation = 0
+                        SkinManager.TargetLength = 0
                     End If
                 Catch
                     ' Mouse lost off screen.
@@ -358,11 +358,11 @@ Partial Public NotInheritable Class RulerForm
                 screenImage.Dispose()
                 screenGraphics.Dispose()
 
-                Dim savedFence As Boolean = SkinManager.IsEnabled
+                Dim savedFence As Boolean = SkinManager.IsFencedOnScreen
 
-                SkinManager.IsEnabled = True
+                SkinManager.IsFencedOnScreen = True
                 ApplySize()
-                SkinManager.IsEnabled = savedFence
+                SkinManager.IsFencedOnScreen = savedFence
 
                 Return
 
@@ -405,7 +405,7 @@ BeginDrag:
 
             Do While SkinManager.IsMoving = True
 
-                If SkinManager.IsEnabled = True Then
+                If SkinManager.IsFencedOnScreen = True Then
                 End If
 
                 Do
@@ -416,10 +416,10 @@ BeginDrag:
                 Loop While SkinManager.IsResizing = True
 
                 ' add/remove tooltip.
-                If SkinManager.IsVisible = False Then
+                If SkinManager.IsHelpShown = False Then
                     RulerToolTip.SetToolTip(RulerPicture, "")
                 End If
-                RulerToolTip.Active = SkinManager.IsVisible
+                RulerToolTip.Active = SkinManager.IsHelpShown
 
                 My.Forms.OverlayForm.Dispose()
 
@@ -454,8 +454,8 @@ BeginDrag:
 
         If SkinManager.IsTracking = True Then
 
-            If SkinManager.IsEnabled = True Then
-                For he As Integer = 100 To SkinManager.Rotation
+            If SkinManager.IsFencedOnScreen = True Then
+                For he As Integer = 100 To SkinManager.TargetLength
                     _lastMousePoint = New Point(RulerPicture.Location.X + he - 1, RulerPicture.Location.Y)
                     If SkinManager.IsPointOnScreen(_lastMousePoint) = True Then
                         RulerWidth = he
@@ -464,13 +464,13 @@ BeginDrag:
                     End If
                 Next
             Else
-                RulerWidth = SkinManager.Rotation
+                RulerWidth = SkinManager.TargetLength
             End If
 
             RulerPicture.Width = RulerWidth
         Else
-            If SkinManager.IsEnabled = True Then
-                For he As Integer = 100 To SkinManager.Rotation
+            If SkinManager.IsFencedOnScreen = True Then
+                For he As Integer = 100 To SkinManager.TargetLength
                     _lastMousePoint = New Point(RulerPicture.Location.X, RulerPicture.Location.Y + he - 1)
                     If SkinManager.IsPointOnScreen(_lastMousePoint) = True Then
                         RulerHeight = he
@@ -479,7 +479,7 @@ BeginDrag:
                     End If
                 Next
             Else
-                RulerHeight = SkinManager.Rotation
+                RulerHeight = SkinManager.TargetLength
             End If
 
             RulerPicture.Height = RulerHeight
@@ -511,10 +511,10 @@ BeginDrag:
 
             If SkinManager.IsTracking = True Then
                 oldLength = RulerWidth
-                SkinManager.Rotation = RulerWidth
+                SkinManager.TargetLength = RulerWidth
             Else
                 oldLength = RulerHeight
-                SkinManager.Rotation = RulerHeight
+                SkinManager.TargetLength = RulerHeight
             End If
 
             Dim dialog As New ProgressForm
@@ -524,7 +524,7 @@ BeginDrag:
             Application.DoEvents()
 
             ' Comparing helps keep it from constantly coming up and going away.
-            If SkinManager.Rotation <> oldLength Then
+            If SkinManager.TargetLength <> oldLength Then
                 ApplySize()
             Else
                 RefreshDisplay()
@@ -540,7 +540,7 @@ BeginDrag:
 
         Static fits As Boolean
 
-        If SkinManager.IsEnabled = True Then
+        If SkinManager.IsFencedOnScreen = True Then
 
             fits = False
 

@@ -44,7 +44,7 @@ Partial Public NotInheritable Class RulerForm
     End Sub
 
     Private Function KeyStep(ByVal e As KeyEventArgs) As Integer
-        Return If(e.Shift, SkinManager.HitTolerance, 1)
+        Return If(e.Shift, SkinManager.BumpStep, 1)
     End Function
 
     ''' <summary>
@@ -97,18 +97,18 @@ Partial Public NotInheritable Class RulerForm
     ''' Help balloons on and off, as the settings dialog sets them.
     ''' </summary>
     Private Sub ShowHelp()
-        SkinManager.IsVisible = Not SkinManager.IsVisible
-        If SkinManager.IsVisible = False Then
+        SkinManager.IsHelpShown = Not SkinManager.IsHelpShown
+        If SkinManager.IsHelpShown = False Then
             RulerToolTip.SetToolTip(RulerPicture, "")
         End If
-        RulerToolTip.Active = SkinManager.IsVisible
+        RulerToolTip.Active = SkinManager.IsHelpShown
     End Sub
 
     ''' <summary>
     ''' The help balloons follow the saved setting, as after the settings dialog.
     ''' </summary>
     Private Sub FinishStartup()
-        RulerToolTip.Active = SkinManager.IsVisible
+        RulerToolTip.Active = SkinManager.IsHelpShown
     End Sub
 
     Private Sub MigrateSettings()
@@ -150,7 +150,7 @@ Partial Public NotInheritable Class RulerForm
     ''' <summary>
     ''' Draws the scale along its side: a tick every 5, longer every 10, 50 and 100, and the
     ''' number of each 100, counted from the zero end and magnified by DrawMode. A value sits on
-    ''' the pixel that a click sets it with. The length label follows when IsTopmost is on.
+    ''' the pixel that a click sets it with. The length label follows when IsLengthShown is on.
     ''' </summary>
     Private Sub DrawTickMarks()
         Dim tickPen As New Pen(SkinManager.CurrentSkin.BorderColor)
@@ -194,7 +194,7 @@ Partial Public NotInheritable Class RulerForm
             End If
         Next
 
-        If SkinManager.IsTopmost Then
+        If SkinManager.IsLengthShown Then
             DrawLengthLabel()
         End If
     End Sub

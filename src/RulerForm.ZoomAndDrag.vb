@@ -115,9 +115,9 @@ Partial Public NotInheritable Class RulerForm
             Me.Location = Me.OriginPoint
             Me.Size = Me.FormSize
             Me.AutoScroll = False
-            ' IsExiting makes RefreshDisplay return immediately, so the many property changes
+            ' IsRefreshSuspended makes RefreshDisplay return immediately, so the many property changes
             ' below do not each trigger a redraw. It is cleared before the final refresh.
-            Me.IsExiting = True
+            Me.IsRefreshSuspended = True
             Me.BackColor = SkinManager.DefaultBackColour
             Me.TransparencyKey = SkinManager.DefaultBackColour
             Me.ZoomPanel.BackgroundImageLayout = ImageLayout.Stretch
@@ -134,7 +134,7 @@ Partial Public NotInheritable Class RulerForm
             SkinManager.DrawMode = 1
             Me.BringToFront()
             Me.UpdateHandleRects()
-            Me.IsExiting = False
+            Me.IsRefreshSuspended = False
             Me.RefreshDisplay()
             My.Forms.BackdropForm.Hide()
             Me.RulerPanel.BringToFront()
@@ -402,15 +402,15 @@ Partial Public NotInheritable Class RulerForm
     End Sub
 
     Private Sub HandleWindowPaint(sender As Object, e As PaintEventArgs)
-        ' IsFullScreen stops re-entry, because setting Size inside the paint handler can raise
+        ' IsInPaint stops re-entry, because setting Size inside the paint handler can raise
         ' another paint.
-        If Me.IsFullScreen Then
+        If Me.IsInPaint Then
             Return
         End If
         If SkinManager.DrawMode = 1 AndAlso Me.IsDragging Then
             Return
         End If
-        Me.IsFullScreen = True
+        Me.IsInPaint = True
         Me.PreviousWindowState = Me.WindowState
         If Me.PreviousWindowState = FormWindowState.Normal Then
             If SkinManager.DrawMode > 1 Then
@@ -424,20 +424,20 @@ Partial Public NotInheritable Class RulerForm
         ElseIf Me.PreviousWindowState = FormWindowState.Minimized Then
             My.Forms.BackdropForm.Hide()
         End If
-        Me.IsFullScreen = False
+        Me.IsInPaint = False
     End Sub
 
     Private Sub RefreshDisplay()
         Try
-            ' IsExiting also serves as a re-entry guard, because DoEvents below can dispatch
+            ' IsRefreshSuspended also serves as a re-entry guard, because DoEvents below can dispatch
             ' events that call back into this method.
-            If Me.IsExiting Then
+            If Me.IsRefreshSuspended Then
                 Return
             End If
             If Me.IsDragging AndAlso SkinManager.DrawMode = 1 Then
                 Return
             End If
-            Me.IsExiting = True
+            Me.IsRefreshSuspended = True
 
             Static PreviousWidth As Integer = -1
             Static PreviousHeight As Integer = -1
@@ -474,6 +474,6 @@ Partial Public NotInheritable Class RulerForm
             End If
         Catch
         End Try
-        Me.IsExiting = False
+        Me.IsRefreshSuspended = False
     End Sub
 End Class

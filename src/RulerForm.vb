@@ -30,10 +30,10 @@ Partial Public NotInheritable Class RulerForm
     Dim PrevScrollY, ScrollX, ScrollY As Integer
     Dim LeftToRightHor As Boolean = True
     Private LeftToRightVer As Boolean = True
-    Dim IsLoading As Boolean = False
-    Private IsClosing As Boolean = False
-    Private IsTracking As Boolean = False
-    Private IsPainting As Boolean = False
+    Dim ShowCentreLine As Boolean = False
+    Private ShowThirdLines As Boolean = False
+    Private ShowGoldenLine As Boolean = False
+    Private SavedShowCentreLine As Boolean = False
 
     Private SnapX As Integer = -1
     Private SnapY As Integer = -1
@@ -43,9 +43,9 @@ Partial Public NotInheritable Class RulerForm
     Private IsFirstActivation As Boolean = True
 
     Private ArrowStep As Object = 10
-    Private Frame As Integer = 0
-    Private IsDirtyRender As Boolean
-    Dim IsSkinPending As Boolean = False
+    Private GrowSteps As Integer = 0
+    Private SavedLengthShown As Boolean
+    Dim IsLengthShownSaved As Boolean = False
     Private HasCommandArguments As Boolean = False
     Private HasCompanion As Boolean
     Private CompanionPath As String = String.Empty
@@ -63,9 +63,9 @@ Partial Public NotInheritable Class RulerForm
     Private ResetZoomInvoker As MethodInvoker = AddressOf ResetZoom
     Private PreviousWindowState As FormWindowState
 
-    Private IsFullScreen As Boolean = False
+    Private IsInPaint As Boolean = False
 
-    Friend IsExiting As Boolean = False
+    Friend IsRefreshSuspended As Boolean = False
 
     Private SkinIndex As Integer = 0
     ''' <summary>
@@ -76,7 +76,7 @@ Partial Public NotInheritable Class RulerForm
     Private SegmentCount As Integer
 
     Friend IsReady As Boolean = True
-    Friend IsStarted As Boolean = False
+    Friend ExitRequested As Boolean = False
 
     Private _components As System.ComponentModel.IContainer
     Private HorizontalRulerPanel As Panel
@@ -227,12 +227,12 @@ Partial Public NotInheritable Class RulerForm
             Me.BackColor = SkinManager.DefaultBackColour
             TransparencyKey = SkinManager.DefaultBackColour
 
-            SkinManager.IsVisible = My.Settings.ShowHelpBalloonsOnRuler
-            SkinManager.IsAnimating = My.Settings.QuickStartup
-            SkinManager.IsEnabled = My.Settings.FenceRulerOnScreen
-            SkinManager.IsCompact = My.Settings.AutoExpand
-            SkinManager.HitTolerance = My.Settings.Bump
-            SkinManager.IsTopmost = My.Settings.ShowLength
+            SkinManager.IsHelpShown = My.Settings.ShowHelpBalloonsOnRuler
+            SkinManager.IsQuickStartup = My.Settings.QuickStartup
+            SkinManager.IsFencedOnScreen = My.Settings.FenceRulerOnScreen
+            SkinManager.IsAutoExpand = My.Settings.AutoExpand
+            SkinManager.BumpStep = My.Settings.Bump
+            SkinManager.IsLengthShown = My.Settings.ShowLength
             SkinManager.IsLoaded = My.Settings.ShowReadingGuide
             SkinManager.ScaleFactor = My.Settings.scale
 
@@ -361,7 +361,7 @@ Partial Public NotInheritable Class RulerForm
             RefreshTimer.Enabled = True
             RefreshTimer.Start()
 
-            If SkinManager.IsAnimating Then
+            If SkinManager.IsQuickStartup Then
                 SkinManager.ManageStartupShortcut(StringDecoder.LookupString(-1266727341))
             End If
 

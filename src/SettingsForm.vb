@@ -11,13 +11,13 @@ Partial Public NotInheritable Class SettingsForm
         Me.Size = SkinManager.ScaleSize(New Size(SkinManager.DefaultWidth, SkinManager.DefaultHeight))
         OriginalSkin = SkinManager.CurrentSkin
 
-        CheckHelp.Checked = SkinManager.IsVisible
-        CheckFence.Checked = SkinManager.IsEnabled
-        CheckAutoExpand.Checked = SkinManager.IsCompact
-        CheckShowLength.Checked = SkinManager.IsTopmost
-        CheckStartup.Checked = SkinManager.IsAnimating
+        CheckHelp.Checked = SkinManager.IsHelpShown
+        CheckFence.Checked = SkinManager.IsFencedOnScreen
+        CheckAutoExpand.Checked = SkinManager.IsAutoExpand
+        CheckShowLength.Checked = SkinManager.IsLengthShown
+        CheckStartup.Checked = SkinManager.IsQuickStartup
         CheckConfirm.Checked = My.Settings.ConfirmOnExit
-        NumericBump.Value = SkinManager.HitTolerance
+        NumericBump.Value = SkinManager.BumpStep
         NumericScale.Value = SkinManager.ScaleFactor
 
         With SkinManager.CurrentSkin
@@ -151,16 +151,16 @@ Partial Public NotInheritable Class SettingsForm
     End Sub
 
     Private Sub ButtonOK_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ButtonOK.Click
-        SkinManager.IsVisible = CheckHelp.Checked
-        SkinManager.IsEnabled = CheckFence.Checked
-        SkinManager.IsCompact = CheckAutoExpand.Checked
-        SkinManager.IsTopmost = CheckShowLength.Checked
-        SkinManager.IsAnimating = CheckStartup.Checked
-        SkinManager.HitTolerance = NumericBump.Value
+        SkinManager.IsHelpShown = CheckHelp.Checked
+        SkinManager.IsFencedOnScreen = CheckFence.Checked
+        SkinManager.IsAutoExpand = CheckAutoExpand.Checked
+        SkinManager.IsLengthShown = CheckShowLength.Checked
+        SkinManager.IsQuickStartup = CheckStartup.Checked
+        SkinManager.BumpStep = NumericBump.Value
         SkinManager.ScaleFactor = NumericScale.Value
 
         My.Settings.scale = SkinManager.ScaleFactor
-        My.Settings.QuickStartup = SkinManager.IsAnimating
+        My.Settings.QuickStartup = SkinManager.IsQuickStartup
         My.Settings.ConfirmOnExit = CheckConfirm.Checked
         My.Settings.Save()
 

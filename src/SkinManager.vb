@@ -37,7 +37,7 @@ Partial Module SkinManager
     Friend MouseAnchor As Point
     Friend Helper As ActionHelper = New ActionHelper
     Friend DrawMode As Integer = 1
-    Friend Rotation As Single = 0
+    Friend TargetLength As Single = 0
     Friend SelectedIndex As Int32 = 0
     Friend HoverIndex As Int32 = 0
     Public CurrentImage As Image = Nothing
@@ -49,14 +49,14 @@ Partial Module SkinManager
     ''' </summary>
     Friend IsNotTracking As Boolean = Not IsTracking
     Friend MouseOffset As Point
-    Friend IsVisible As Boolean = True
-    Friend IsAnimating As Boolean = False
-    Friend IsEnabled As Boolean = True
-    Friend IsCompact As Boolean = False
-    Friend IsTopmost As Boolean = True
+    Friend IsHelpShown As Boolean = True
+    Friend IsQuickStartup As Boolean = False
+    Friend IsFencedOnScreen As Boolean = True
+    Friend IsAutoExpand As Boolean = False
+    Friend IsLengthShown As Boolean = True
     Friend IsLoaded As Boolean = False
-    Friend HitTolerance As Int32 = 15
-    Friend IsPaused As Boolean = False
+    Friend BumpStep As Int32 = 15
+    Friend IsExitConfirmed As Boolean = False
     Friend IsRunning As Boolean = False
     Friend IsSnapping As Boolean = False
     Friend IsDirty As Boolean = False

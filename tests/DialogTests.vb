@@ -20,7 +20,7 @@ Public Class DialogTests
     Public Sub DecliningTheExitQuestionKeepsTheRuler()
         Ui.Answer(Of AboutForm)(Sub(dialog) dialog.ButtonNo.PerformClick())
         Ui.Press(Ruler, Keys.Escape)
-        Assert.False(SkinManager.IsPaused)
+        Assert.False(SkinManager.IsExitConfirmed)
         Assert.True(Ui.Run(Function() Ruler.Visible))
     End Sub
 

@@ -43,7 +43,7 @@ Public Class RulerTests
         Ui.Press(Ruler, Keys.Right)
         Ui.Press(Ruler, Keys.Down)
         Ui.Press(Ruler, Keys.Left Or Keys.Shift)
-        Assert.Equal(New Point(start.X + 1 - SkinManager.HitTolerance, start.Y + 1), Location)
+        Assert.Equal(New Point(start.X + 1 - SkinManager.BumpStep, start.Y + 1), Location)
     End Sub
 
     <Fact>
@@ -58,10 +58,10 @@ Public Class RulerTests
     <Fact>
     Public Sub TheFenceKeepsTheRulerOnScreenOnlyWhenOn()
         Ui.Run(Sub() Ruler.RulerPanel.Location = New Point(0, 0))
-        SkinManager.IsEnabled = True
+        SkinManager.IsFencedOnScreen = True
         Ui.Press(Ruler, Keys.Left)
         Assert.Equal(New Point(0, 0), Location)
-        SkinManager.IsEnabled = False
+        SkinManager.IsFencedOnScreen = False
         Ui.Press(Ruler, Keys.Left)
         Assert.Equal(New Point(-1, 0), Location)
     End Sub
@@ -189,7 +189,7 @@ Public Class RulerTests
 
     <Fact>
     Public Sub AutoExpandTakesBackJustTheStepsItGrewTheGuideBy()
-        SkinManager.IsCompact = True
+        SkinManager.IsAutoExpand = True
         Ui.Press(Ruler, Keys.Divide)
         Ui.Press(Ruler, Keys.I Or Keys.Shift)
         Dim hover As Action = Sub()
@@ -213,7 +213,7 @@ Public Class RulerTests
             Ui.Mouse(Ruler, "OnMouseMove", MouseButtons.None, 50, 300)
             Assert.Equal(40, Value("ReadingGuideThickness"))
         Finally
-            SkinManager.IsCompact = False
+            SkinManager.IsAutoExpand = False
             Ui.Press(Ruler, Keys.I Or Keys.Shift)
         End Try
     End Sub
@@ -259,9 +259,9 @@ Public Class RulerTests
     Public Sub HoveringAnIconShowsItsTipAndTheHelpIconTurnsTipsOff()
         Ui.Mouse(Ruler, "OnMouseMove", MouseButtons.None, 5, 75)
         Assert.StartsWith("-1266713815", Ui.Run(Function() Ruler.RulerToolTip.GetToolTip(Ruler.RulerPanel)))
-        Dim shown As Boolean = SkinManager.IsVisible
+        Dim shown As Boolean = SkinManager.IsHelpShown
         Ui.Mouse(Ruler, "OnMouseDown", MouseButtons.Left, 5, 95)
-        Assert.Equal(Not shown, SkinManager.IsVisible)
+        Assert.Equal(Not shown, SkinManager.IsHelpShown)
         Assert.Equal(Not shown, Ui.Run(Function() Ruler.RulerToolTip.Active))
     End Sub
 
