@@ -60,7 +60,7 @@ Partial Public NotInheritable Class OverlayForm
         Catch ex As Exception
             ' Any failure while applying the skin ends this handler with a message box and leaves
             ' the form as it was.
-            MsgBox("Error: " & ex.Message.ToString, MsgBoxStyle.Critical, "Error")
+            MsgBox("Error: " & ex.Message, MsgBoxStyle.Critical, "Error")
 
         End Try
     End Sub

@@ -357,7 +357,6 @@ Partial Public NotInheritable Class RulerForm
                         ' The label is right-aligned against x 81. A wider text starts further
                         ' left and can go below 0.
                         Dim rightEdge As Single = 81
-                        textSize = _canvas.MeasureString(label, SkinManager.TextFont)
                         textOffset = rightEdge - textSize.Width
                         _canvas.DrawString(label, SkinManager.TextFont, New SolidBrush(SkinManager.CurrentSkin.TextColor), textOffset, RulerHeight * SkinManager.DrawMode - textHeight)
                     Else

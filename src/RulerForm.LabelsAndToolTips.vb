@@ -122,10 +122,9 @@ Partial Public NotInheritable Class RulerForm
                     ' Scales x and rounds to one decimal. For example, x = 15 with ScaleFactor 0.5
                     ' gives 75 / 10 = 7.5. CInt rounds halves to even, and CStr uses the current
                     ' culture's decimal separator.
-                    str = CStr(CInt(CDbl(CStr(x)) * SkinManager.ScaleFactor * 10) / 10)
+                    str = CStr(CInt(CDbl(x) * SkinManager.ScaleFactor * 10) / 10)
                     str_MeasureString = _canvas.MeasureString(str, str_font)
                     str_width = CInt(str_MeasureString.Width)
-                    str_MeasureString = _canvas.MeasureString(str, str_font)
                     str_height = CInt(str_MeasureString.Height)
 
                     If SkinManager.IsTracking Then
@@ -152,7 +151,7 @@ Partial Public NotInheritable Class RulerForm
                             cor_pos_y_start = 22
                         End If
 
-                        str = CStr(CInt(CDbl(CStr(x)) * SkinManager.ScaleFactor * 10) / 10)
+                        str = CStr(CInt(CDbl(x) * SkinManager.ScaleFactor * 10) / 10)
                         str_MeasureString = _canvas.MeasureString(str, str_font)
                         pos_x_text_start = CInt(str_MeasureString.Width)
                         If LeftToRightHor Then
@@ -196,7 +195,7 @@ Partial Public NotInheritable Class RulerForm
                             str_font = SkinManager.TextFont
                         End If
 
-                        str = CStr(CInt(CDbl(CStr(x)) * SkinManager.ScaleFactor * 10) / 10)
+                        str = CStr(CInt(CDbl(x) * SkinManager.ScaleFactor * 10) / 10)
                         str_MeasureString = _canvas.MeasureString(str, str_font)
                         pos_x_text_start = CInt(str_MeasureString.Width)
 
@@ -217,7 +216,7 @@ Partial Public NotInheritable Class RulerForm
                     End If
 
                     If SkinManager.IsTracking Then
-                        str = CStr(CInt(CDbl(CStr(x)) * SkinManager.ScaleFactor * 10) / 10)
+                        str = CStr(CInt(CDbl(x) * SkinManager.ScaleFactor * 10) / 10)
                         str_MeasureString = _canvas.MeasureString(str, str_font)
                         pos_x_text_start = CInt(str_MeasureString.Width)
                         If mark = 1 Then
@@ -233,7 +232,7 @@ Partial Public NotInheritable Class RulerForm
                             _canvas.DrawString(str, str_font, br, CSng(RulerWidth * SkinManager.DrawMode - (y + 1) * 100 * SkinManager.DrawMode + ((100 * SkinManager.DrawMode) / 2 - pos_x_text_start / 2)), pos_y_text)
                         End If
                     Else
-                        str = CStr(CInt(CDbl(CStr(x)) * SkinManager.ScaleFactor * 10) / 10)
+                        str = CStr(CInt(CDbl(x) * SkinManager.ScaleFactor * 10) / 10)
                         ' Only the local copies are shifted, so short rulers move marks 1 and 2
                         ' down for this call alone.
                         If SkinManager.IsNotTracking AndAlso RulerHeight <= 215 Then
@@ -262,7 +261,7 @@ Partial Public NotInheritable Class RulerForm
                             pos_y_mm_1_corr = pos_y_mm_1_corr + 5
                         End If
 
-                        str = CStr(CInt(CDbl(CStr(x)) * SkinManager.ScaleFactor * 10) / 10)
+                        str = CStr(CInt(CDbl(x) * SkinManager.ScaleFactor * 10) / 10)
                         str_MeasureString = _canvas.MeasureString(str, str_font)
                         pos_x_text_start = CInt(str_MeasureString.Width)
 
@@ -360,7 +359,7 @@ Partial Public NotInheritable Class RulerForm
                         End If
                     Else
                         str_font = SkinManager.TextFont
-                        str = CStr(CInt(CDbl(CStr(x)) * SkinManager.ScaleFactor * 10) / 10)
+                        str = CStr(CInt(CDbl(x) * SkinManager.ScaleFactor * 10) / 10)
                         str_MeasureString = _canvas.MeasureString(str, str_font)
                         pos_x_text_start = CInt(str_MeasureString.Width)
                         ' If mark is outside 1 to 4, both values stay 0, so the label is drawn at
@@ -413,7 +412,7 @@ Partial Public NotInheritable Class RulerForm
                 Case 5
                     Dim cor_pos_x As Integer
                     str_font = SkinManager.TextFont
-                    str = CStr(CInt(CDbl(CStr(x)) * SkinManager.ScaleFactor * 10) / 10)
+                    str = CStr(CInt(CDbl(x) * SkinManager.ScaleFactor * 10) / 10)
 
                     ' In horizontal mode the position depends only on mark and ScaleOnTop, never
                     ' on y. All calls with the same mark land at the same point.
@@ -848,8 +847,6 @@ Partial Public NotInheritable Class RulerForm
     Private Sub CheckForUpgrade()
 
         Dim verNew As Version = System.Reflection.Assembly.GetExecutingAssembly().GetName().Version
-        Dim str_ver As String = verNew.ToString()
-
         ' The stored version string is compared with the running assembly's version, so this block
         ' runs once for each new version.
         If SettingsHolder.Settings.ApplicationVersion <> verNew.ToString() Then
@@ -858,7 +855,7 @@ Partial Public NotInheritable Class RulerForm
             ' replace it.
             MigrateSettings()
             SettingsHolder.Settings.Upgrade()
-            SettingsHolder.Settings.ApplicationVersion = str_ver
+            SettingsHolder.Settings.ApplicationVersion = verNew.ToString()
 
         End If
 

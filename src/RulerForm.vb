@@ -122,8 +122,7 @@ Partial Public NotInheritable Class RulerForm
 
             Dim cmd_str As String = Command().Trim.ToLower
 
-            Dim all_scrs As Screen() = Screen.AllScreens
-            SkinManager.Screens = all_scrs
+            SkinManager.Screens = Screen.AllScreens
 
             Dim lastScreenIndex As Short = CShort(SkinManager.Screens.Length - 1)
             Dim screenIndex As Short
@@ -367,7 +366,7 @@ Partial Public NotInheritable Class RulerForm
 
             ' For this option the form is shrunk and moved off-screen before exit, so nothing
             ' flashes. InstallSkinFromCommand ignores the same option.
-            If Command().ToString.ToUpper.Contains(StringDecoder.LookupString(-1266727354)) Then
+            If Command().ToUpper.Contains(StringDecoder.LookupString(-1266727354)) Then
                 Me.Size = New Size(1, 1)
                 Me.Location = New Point(-500, -500)
                 Application.Exit()
@@ -442,7 +441,7 @@ Partial Public NotInheritable Class RulerForm
         Dim str_tmpsel_s As String
         Dim sourcePath As String
         Try
-            sourcePath = Command().ToString.Trim
+            sourcePath = Command().Trim
             If sourcePath.Length = 0 Then Exit Sub
 
             str_tmpsel_s = sourcePath

@@ -977,11 +977,10 @@ Partial Module SkinManager
             path = SkinDirectory & StringDecoder.LookupString(-1266727466) & skinName & StringDecoder.LookupString(-1266727529)
 
             SkinStore(Of galvorix.Ruler).Load(path)
-            Dim bol As Boolean = SkinStore(Of galvorix.Ruler).Load(path).SkinEnabled
-            IsSkinEnabled = bol
+            IsSkinEnabled = SkinStore(Of galvorix.Ruler).Load(path).SkinEnabled
 
         Catch ex As Exception
-            MsgBox(ex.Message.ToString)
+            MsgBox(ex.Message)
             MsgBox(Resources.GetString(StringDecoder.LookupString(-1266719734)) & StringDecoder.LookupString(-1266727407) & skinName, MsgBoxStyle.Exclamation, Resources.GetString(StringDecoder.LookupString(-1266724496)))
         End Try
 
