@@ -227,11 +227,11 @@ Partial Public NotInheritable Class RulerForm
             ' The record icon is drawn after the regular icons so it paints over slots C and D.
             ' Which flags are checked depends on the orientation.
             If SkinManager.IsTracking Then
-                If SkinManager.IsRunning Then SkinManager.DrawRecordIcon(_canvas, PanelBoundsC)
-                If SkinManager.IsSnapping Then SkinManager.DrawRecordIcon(_canvas, PanelBoundsD)
+                If SkinManager.IsHorizontalStartLocked Then SkinManager.DrawRecordIcon(_canvas, PanelBoundsC)
+                If SkinManager.IsHorizontalEndLocked Then SkinManager.DrawRecordIcon(_canvas, PanelBoundsD)
             Else
-                If SkinManager.IsDirty Then SkinManager.DrawRecordIcon(_canvas, PanelBoundsC)
-                If SkinManager.IsActive Then SkinManager.DrawRecordIcon(_canvas, PanelBoundsD)
+                If SkinManager.IsVerticalStartLocked Then SkinManager.DrawRecordIcon(_canvas, PanelBoundsC)
+                If SkinManager.IsVerticalEndLocked Then SkinManager.DrawRecordIcon(_canvas, PanelBoundsD)
             End If
             'ДЕЛАЕМ КРАСИВУЮ РАМКУ ВОКРУГ ШКАЛЫ
             If Not SkinManager.IsLoaded Or Not SkinManager.IsInitialized Then

@@ -184,15 +184,15 @@ Partial Public NotInheritable Class RulerForm
                     'Help balloons
                     If NativeMethods.GetAsyncKeyState(Keys.LControlKey) <> 0 Then
                         If SkinManager.IsTracking Then
-                            SkinManager.IsRunning = Not SkinManager.IsRunning
+                            SkinManager.IsHorizontalStartLocked = Not SkinManager.IsHorizontalStartLocked
                         Else
-                            SkinManager.IsDirty = Not SkinManager.IsDirty
+                            SkinManager.IsVerticalStartLocked = Not SkinManager.IsVerticalStartLocked
                         End If
                     Else
                         If SkinManager.IsTracking Then
-                            SkinManager.IsSnapping = Not SkinManager.IsSnapping
+                            SkinManager.IsHorizontalEndLocked = Not SkinManager.IsHorizontalEndLocked
                         Else
-                            SkinManager.IsActive = Not SkinManager.IsActive
+                            SkinManager.IsVerticalEndLocked = Not SkinManager.IsVerticalEndLocked
                         End If
                     End If
 

@@ -160,9 +160,9 @@ Partial Public NotInheritable Class RulerForm
                 If ContainsPoint(tmp, PanelBoundsD) = True Then
 
                     If SkinManager.IsTracking = True Then
-                        SkinManager.IsSnapping = Not SkinManager.IsSnapping ' sets the hash mark to visible or not.
+                        SkinManager.IsHorizontalEndLocked = Not SkinManager.IsHorizontalEndLocked ' sets the hash mark to visible or not.
                     Else
-                        SkinManager.IsActive = Not SkinManager.IsActive ' sets the hash mark to visible or not.
+                        SkinManager.IsVerticalEndLocked = Not SkinManager.IsVerticalEndLocked ' sets the hash mark to visible or not.
                     End If
 
                 Else
@@ -171,9 +171,9 @@ Partial Public NotInheritable Class RulerForm
                     If ContainsPoint(tmp, PanelBoundsC) = True Then
 
                         If SkinManager.IsTracking = True Then
-                            SkinManager.IsRunning = Not SkinManager.IsRunning ' sets the hash mark to visible or not.
+                            SkinManager.IsHorizontalStartLocked = Not SkinManager.IsHorizontalStartLocked ' sets the hash mark to visible or not.
                         Else
-                            SkinManager.IsDirty = Not SkinManager.IsDirty ' sets the hash mark to visible or not.
+                            SkinManager.IsVerticalStartLocked = Not SkinManager.IsVerticalStartLocked ' sets the hash mark to visible or not.
                         End If
 
                     End If

@@ -190,11 +190,11 @@ Partial Public NotInheritable Class RulerForm
             If SkinManager.IsTracking Then
                 ' When IsTracking is set, the ruler shows the horizontal image and its length is
                 ' RulerWidth. Otherwise it shows the vertical image and its length is RulerHeight.
-                If (Me.IsResizing And SkinManager.IsSnapping) OrElse (Me.IsMoving And SkinManager.IsRunning) Then
+                If (Me.IsResizing And SkinManager.IsHorizontalEndLocked) OrElse (Me.IsMoving And SkinManager.IsHorizontalStartLocked) Then
                     Exit Try
                 End If
             Else
-                If (Me.IsResizing And SkinManager.IsActive) OrElse (Me.IsMoving And SkinManager.IsDirty) Then
+                If (Me.IsResizing And SkinManager.IsVerticalEndLocked) OrElse (Me.IsMoving And SkinManager.IsVerticalStartLocked) Then
                     Exit Try
                 End If
             End If
@@ -387,13 +387,13 @@ Partial Public NotInheritable Class RulerForm
         If SkinManager.IsTracking Then
             ' These skin flags lock one axis while dragging. When IsTracking is set, only Y may
             ' change.
-            If SkinManager.IsRunning Or SkinManager.IsSnapping Then
+            If SkinManager.IsHorizontalStartLocked Or SkinManager.IsHorizontalEndLocked Then
                 Me.RulerPanel.Location = New Point(Me.RulerPanel.Location.X, target.Y)
             Else
                 Me.RulerPanel.Location = target
             End If
         Else
-            If SkinManager.IsDirty Or SkinManager.IsActive Then
+            If SkinManager.IsVerticalStartLocked Or SkinManager.IsVerticalEndLocked Then
                 Me.RulerPanel.Location = New Point(target.X, Me.RulerPanel.Location.Y)
             Else
                 Me.RulerPanel.Location = target

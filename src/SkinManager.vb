@@ -57,10 +57,10 @@ Partial Module SkinManager
     Friend IsLoaded As Boolean = False
     Friend BumpStep As Int32 = 15
     Friend IsExitConfirmed As Boolean = False
-    Friend IsRunning As Boolean = False
-    Friend IsSnapping As Boolean = False
-    Friend IsDirty As Boolean = False
-    Friend IsActive As Boolean = False
+    Friend IsHorizontalStartLocked As Boolean = False
+    Friend IsHorizontalEndLocked As Boolean = False
+    Friend IsVerticalStartLocked As Boolean = False
+    Friend IsVerticalEndLocked As Boolean = False
     Friend Origin As New Point(0, 0)
     Friend WorkingArea As Rectangle
     Friend DpiScale As Single = 1 ' Define aumento ou diminuição de tamanho da régua ( 2 = 100% a mais, 1 = tamanho original, 0.5 = 50% )
