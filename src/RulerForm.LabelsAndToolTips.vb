@@ -501,7 +501,7 @@ Partial Public NotInheritable Class RulerForm
     End Sub
 
     Private Sub OnTick(ByVal sender As Object, ByVal e As System.EventArgs)
-        IsDragging = False
+        If MouseButtons = MouseButtons.None Then IsDragging = False
         If SkinManager.IsAutoExpand Then
 
             Dim layoutChanged As Boolean = False

@@ -51,8 +51,19 @@ Public Class RulerTests
         Dim start As Point = Location
         Ui.Mouse(Ruler, "OnMouseDown", MouseButtons.Left, 300, 60)
         Ui.Mouse(Ruler, "OnMouseMove", MouseButtons.Left, 340, 30)
-        Ui.Mouse(Ruler, "OnMouseUp", MouseButtons.Left, 340, 30)
-        Assert.Equal(New Point(start.X + 40, start.Y - 30), Location)
+        ' A tick of the auto-expand timer while the button is held does not end the drag: the
+        ' button is held in the X driver's state, which Control.MouseButtons reads under Mono.
+        Dim buttonState As Reflection.FieldInfo = GetType(Control).Assembly.GetType("System.Windows.Forms.XplatUIX11").GetField("MouseState", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static)
+        buttonState.SetValue(Nothing, MouseButtons.Left)
+        Ui.Run(Sub() Ui.Call_(Ruler, "OnTick", Nothing, EventArgs.Empty))
+        buttonState.SetValue(Nothing, MouseButtons.None)
+        Ui.Mouse(Ruler, "OnMouseMove", MouseButtons.Left, 310, 70)
+        Assert.Equal(New Point(start.X + 50, start.Y - 20), Location)
+        ' A tick once the button is up ends it, though its release was not seen.
+        Ui.Run(Sub() Ui.Call_(Ruler, "OnTick", Nothing, EventArgs.Empty))
+        Ui.Mouse(Ruler, "OnMouseMove", MouseButtons.Left, 320, 80)
+        Ui.Mouse(Ruler, "OnMouseUp", MouseButtons.Left, 320, 80)
+        Assert.Equal(New Point(start.X + 50, start.Y - 20), Location)
     End Sub
 
     <Fact>
